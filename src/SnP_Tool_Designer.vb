@@ -1,0 +1,4 @@
+Partial Class SnP_Tool
+    Inherits System.Windows.Forms.Form
+
+End Class

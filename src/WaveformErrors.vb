@@ -1,0 +1,36 @@
+''' <summary>
+''' NoError is 0, and each name without an explicit value takes the previous value plus one.
+''' </summary>
+Public Enum WaveformErrors
+    NoError
+    OutOfRange
+    XMinOutofRange
+    XMaxOutofRange
+    XMinGreaterXMax
+    IndexMinOutofRange
+    IndexMaxOutofRange
+    IndexMinGreaterIndexMax
+    Complex
+    NotComplex
+    XDataIncompatible
+    YDataIncompatible = 11
+    ''' <summary>
+    ''' This name and YDataIncompatible both hold 11, so a code of 11 matches either, and
+    ''' InvalidName follows at 12.
+    ''' </summary>
+    InvalidNumPoints = 11
+    InvalidName
+    IncompatibleRealImagException
+    SParameterMissing
+    WindowNumPointsLow
+    InvalidNumBalancedPorts
+    InvalidFileData
+    WidthTooLarge
+    WidthMustBePositive
+    PercentOutOfRange
+    VoltageTooLarge
+    WaveformCollectionEmpty
+    PortDoesNotExist
+    InsufficientWritePermissions
+    InvalidFrequencyStart
+End Enum
