@@ -454,7 +454,7 @@ Public Module WaveformSI
             ' dB output stores 20 * log10(|S|) as primary data and atan2(im, re) in degrees as
             ' secondary data; |S| = 0.1 gives -20 dB, and a zero magnitude gives negative
             ' infinity.
-            Case FrequencyReturnType.dB
+            Case FrequencyReturnType.LogMagDegrees
 
                 ' Create storage arrays
                 Dim magnitudeData As ILArray(Of Double) = New Double(0) {}
