@@ -169,7 +169,7 @@ Public Class WaveformCollection
     ''' <summary>
     ''' Returns or sets the waveform using the waveform name. Throws an error if specified waveform is not found or if the collection is empty.
     ''' </summary>
-    Public Overloads Property ITEM(ByVal name As String) As Waveform
+    Default Public Overloads Property ITEM(ByVal name As String) As Waveform
         Get
             ' Membership is tested against the name list so that a missing name throws
             ' KeyNotFoundException instead of the base indexer returning Nothing.
@@ -186,7 +186,7 @@ Public Class WaveformCollection
     ''' <summary>
     ''' Returns or sets the waveform using the waveform index. Throws error if specified index is not valid.
     ''' </summary>
-    Public Overloads Property ITEM(ByVal index As Integer) As Waveform
+    Default Public Overloads Property ITEM(ByVal index As Integer) As Waveform
         Get
             ' Valid indices run from 0 to Count - 1; for an empty collection the message reads
             ' "Range: 0 to -1".
