@@ -169,8 +169,9 @@ Module wfCalculation
         Dim S4PWFC As New WaveformCollection
         Dim sParameterRealData As ILArray(Of Double) = New Double(0) {}
         Dim sParameterImagData As ILArray(Of Double) = New Double(0) {}
-        ' For example, a count of 9 gives 3 ports.
-        Dim NumPorts As Integer = CInt(Math.Sqrt(SnPWFC.Count))
+        ' Only the real/imaginary waveforms count, not the dB copies that Load_SnP_Click appends:
+        ' for example, 9 of them give 3 ports.
+        Dim NumPorts As Integer = CInt(Math.Sqrt(SnPWFC.Values.Count(Function(wfm) wfm.Y.primaryUnits = "Real")))
 
         If NumPorts = 0 Or Zref = Z0 Then Return SnPWFC
 
