@@ -389,6 +389,8 @@ Partial Public Class SnP_Tool
         Dim sdata33 As New Waveform
 
         Dim SnPWFC_new As New WaveformCollection
+        Dim NumberOfPorts_new As Integer
+        Dim Z0_new As Double
 
         If (OpenFileDialog1.ShowDialog() = DialogResult.OK) Then
             ' Both buttons stay disabled while importing so neither handler runs on a half-built
@@ -396,10 +398,10 @@ Partial Public Class SnP_Tool
             Load_SnP.Enabled = False
             TakeMeasurement.Enabled = False
             datapath.Text = OpenFileDialog1.FileName
-            Dim Position_of_slash As Integer = InStr(StrReverse(datapath.Text), "\")
+            Dim Position_of_slash As Integer = InStr(StrReverse(datapath.Text), IO.Path.DirectorySeparatorChar)
 
-            ' Takes the text after the last backslash. For "D:\x\a.s2p" the reversed string has
-            ' "\" at position 6, giving start 10 - 6 + 2 = 6 and length 5, which is "a.s2p".
+            ' Takes the text after the last directory separator. For "/x/a.s2p" the reversed
+            ' string has "/" at position 6, giving start 8 - 6 + 2 = 4 and length 5, which is "a.s2p".
             SnP_Filename = Mid(datapath.Text, Len(datapath.Text) - Position_of_slash + 2, Position_of_slash - 1)
             ' The last three characters, uppercased, pick the dB breakdown below. ".s4p" and
             ' larger files get none.
@@ -409,11 +411,13 @@ Partial Public Class SnP_Tool
             Prompt_Main.ForeColor = Drawing.Color.DarkOrange
             Application.DoEvents()
 
-            If ImportSnP.ImportSnPFile(datapath.Text, SnPWFC_new, Frequency, NumberOfPorts, Z0) = WaveformErrors.NoError Then
+            If ImportSnP.ImportSnPFile(datapath.Text, SnPWFC_new, Frequency, NumberOfPorts_new, Z0_new) = WaveformErrors.NoError Then
 
-                ' SnPWFC changes only on success, so a failed import leaves the previous
-                ' collection in place for measurements.
+                ' SnPWFC, NumberOfPorts and Z0 change only on success, so a failed import leaves
+                ' the previous data in place for measurements.
                 SnPWFC = SnPWFC_new
+                NumberOfPorts = NumberOfPorts_new
+                Z0 = Z0_new
 
             Else
 
