@@ -564,10 +564,10 @@ Partial Public Class SnP_Tool
             TestName_list.Add(temp1D)
 
 
-            ' Rows whose name contains no "Z" are overwritten with the newest Zref, so one Zref is
-            ' shared by all of them.
+            ' Rows whose parameter contains no "Z" are overwritten with the newest Zref, so one
+            ' Zref is shared by all of them.
             For i = 0 To TestName_list.Count - 1
-                If TestName_list.Item(i)(0).ToUpper.IndexOf("Z") < 0 Then
+                If TestName_list.Item(i)(1).ToUpper.IndexOf("Z") < 0 Then
                     TestName_list.Item(i)(4) = Zref
                 End If
             Next
