@@ -799,13 +799,13 @@ Public Module WaveformSI
 
         ' Update our convolved array based on the mode given
         Dim returnConvolvedArray As Double() = New Double(0) {}
-        ' Output sizes, traced for 5 samples and 3 taps: Same copies max(5, 3) + 1 = 6 values from
-        ' yData(1), Valid copies |5 - 3| + 1 = 3 values from yData(2), and Full copies all 8. Any
-        ' other mode returns a single zero.
+        ' Output sizes, traced for 5 samples and 3 taps: Same copies max(5, 3) = 5 values from
+        ' yData(1), Valid copies |5 - 3| + 1 = 3 values from yData(2), and Full copies the first
+        ' 5 + 3 - 1 = 7. Any other mode returns a single zero.
         Select Case mode
             Case FilterMode.Same
                 ' Create the return array of the correct size
-                returnConvolvedArray = New Double(Math.Max(data.Length, filter.Length)) {}
+                returnConvolvedArray = New Double(Math.Max(data.Length, filter.Length) - 1) {}
                 Array.Copy(yData, fOffset, returnConvolvedArray, 0, returnConvolvedArray.Length)
             Case FilterMode.Valid
                 ' Create the return array of the correct size
@@ -813,7 +813,7 @@ Public Module WaveformSI
                 Array.Copy(yData, filter.Length - 1, returnConvolvedArray, 0, returnConvolvedArray.Length)
             Case FilterMode.Full
                 ' Create the return array of the correct size
-                returnConvolvedArray = New Double(data.Length + filter.Length - 1) {}
+                returnConvolvedArray = New Double(data.Length + filter.Length - 2) {}
                 Array.Copy(yData, returnConvolvedArray, returnConvolvedArray.Length)
         End Select
 
