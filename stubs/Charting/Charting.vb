@@ -295,12 +295,6 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             line = owner
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return XValues.Count
-            End Get
-        End Property
-
         Public Sub AddXY(x As Double, y As Double)
             XValues.Add(x)
             YValues.Add(y)

@@ -84,6 +84,10 @@ Namespace ILNumerics
             Return data(row + column * rows)
         End Function
 
+        ''' <summary>
+        ''' Column-major linear index. One past the end answers zero: NicolsonGans reads Vs there in
+        ''' its last turn and writes it one past the end of Vp, which grows by that zero cell.
+        ''' </summary>
         Public Function GetValue(index As Integer) As TValue
             If index >= data.Length Then Return Nothing
             Return data(index)
