@@ -30,7 +30,7 @@ Public Class MeasurementTests
             Assert.Contains("SnP data import ERROR!", Assert.Single(desk.Messages))
             Assert.Equal(4, desk.Field("NumberOfPorts"))
             desk.Plot(0)
-            Assert.Equal(-7.1309, desk.Form.Chart1.Series("dd").Points.YValues(0), 4)
+            Assert.Equal(-7.1309464, desk.Form.Chart1.Series("dd").Points.YValues(0), 0.00001)
         End Using
     End Sub
 
@@ -82,6 +82,28 @@ Public Class MeasurementTests
             Dim ohms As String() = File.ReadAllLines(Assert.Single(Directory.GetFiles(desk.Folder, "Zparam_Ohms_four.s4p_*.csv")))
             Assert.Equal("Time (S),zdd (Ohm)", ohms(0))
             Assert.All(ohms.Skip(1).Take(100), Sub(row) Assert.Equal(100, CDbl(row.Split(","c)(1)), 6))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("four.s4p", "SDD,A,B,-7.1309464;SCD,A,B,-26.020601;SDC,A,B,-26.020601;SCC,A,B,-6.7448433;SCD21-SDD21,A,B,-18.8896546;CMRR,A,B,18.8896546")>
+    <InlineData("three.s3p", "SSD,1,P,-10.9691001;SSC,1,P,-4.9485002;CMRR2,1,P,-6.0205999;SDS,P,1,-10.9691001;SCS,P,1,-4.9485002;CMRR1,P,1,-6.0205999")>
+    Public Sub MixedModeTestsCombineTheirTermsInPlotsAndMeasurements(file As String, cases As String)
+        Using desk As New Desk()
+            desk.Click("Load_SnP_Click", Desk.Data(file))
+            If file = "four.s4p" Then desk.AddPair("A", 1, 2) : desk.AddPair("B", 3, 4) Else desk.AddPair("P", 2, 3)
+            Dim tests As String()() = cases.Split(";"c).Select(Function(test) test.Split(","c)).ToArray()
+            For Each test In tests
+                desk.AddTest(test(0), test(0), If(IsNumeric(test(1)), CInt(test(1)), test(1)), If(IsNumeric(test(2)), CInt(test(2)), test(2)))
+            Next
+            desk.Form.ExportData.Checked = True
+            desk.Click("TakeMeasurement_click")
+            Dim measured As String() = IO.File.ReadAllLines(Directory.GetFiles(desk.Folder, "Sparam_dB_*.csv")(0))(1).Split(","c)
+            For row As Integer = 0 To tests.Length - 1
+                desk.Plot(row)
+                Assert.Equal(CDbl(tests(row)(3)), desk.Form.Chart1.Series(tests(row)(0)).Points.YValues(0), 0.00001)
+                Assert.Equal(CDbl(tests(row)(3)), CDbl(measured(row + 1)), 0.00001)
+            Next
         End Using
     End Sub
 
