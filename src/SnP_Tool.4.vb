@@ -368,7 +368,7 @@ Partial Public Class SnP_Tool
     End Sub
 
     '--------  when a cell is double-clicked, find its name and plot the chart  ----------
-    Private Sub DataGridView_TestName_CellContentClick_1(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_TestName.CellContentDoubleClick
+    Private Sub DataGridView_TestName_CellContentClick_1(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_TestName.CellDoubleClick
         ' Finds the first grid row that has any selected cell, uses its index to look up
         ' TestName_list, and plots when the test name is non-empty.
         Dim anycellselected As Boolean = False
