@@ -59,6 +59,12 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             End Using
         End Sub
 
+        ' Mono hands the mouse wheel to the focused control, so a click on the chart focuses it.
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            MyBase.OnMouseDown(e)
+            Focus()
+        End Sub
+
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             If ChartAreas.Count > 0 Then BuildPane(ClientRectangle).Draw(e.Graphics)
