@@ -25,6 +25,17 @@ Friend Class Desk
         Form = New SnP_Tool()
     End Sub
 
+    ''' <summary>
+    ''' A window with four.s4p loaded and the pairs A (ports 1, 2) and B (ports 3, 4).
+    ''' </summary>
+    Public Shared Function WithPairs() As Desk
+        Dim desk As New Desk()
+        desk.Click("Load_SnP_Click", Data("four.s4p"))
+        desk.AddPair("A", 1, 2)
+        desk.AddPair("B", 3, 4)
+        Return desk
+    End Function
+
     Public Shared Function Data(name As String) As String
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
     End Function

@@ -47,10 +47,7 @@ Public Class ListTests
 
     <Fact>
     Public Sub PairFilesAreSavedAndLoadedSkippingBadRows()
-        Using desk As New Desk()
-            desk.Click("Load_SnP_Click", Desk.Data("four.s4p"))
-            desk.AddPair("A", 1, 2)
-            desk.AddPair("B", 3, 4)
+        Using desk As Desk = Desk.WithPairs()
             Dim saved As String = Path.Combine(desk.Folder, "pairs.txt")
             File.WriteAllText(saved, "")
             desk.Click("Button_Save_DiffPair_Click", saved)
@@ -68,10 +65,7 @@ Public Class ListTests
 
     <Fact>
     Public Sub TestNamesFollowTheParameterAndTheSignalListFollowsEveryChange()
-        Using desk As New Desk()
-            desk.Click("Load_SnP_Click", Desk.Data("four.s4p"))
-            desk.AddPair("A", 1, 2)
-            desk.AddPair("B", 3, 4)
+        Using desk As Desk = Desk.WithPairs()
             Dim form As SnP_Tool = desk.Form
             For Each choice In {({"S", "1,2,3,4", "1,2,3,4"}), ({"SSD", "1,2,3,4", "A,B"}), ({"SDS", "A,B", "1,2,3,4"}), ({"SDD", "A,B", "A,B"})}
                 form.TestParameter_Selected.SelectedItem = choice(0)
@@ -107,9 +101,7 @@ Public Class ListTests
 
     <Fact>
     Public Sub TestNameFilesAreSavedAndLoadedKeepingValidRows()
-        Using desk As New Desk()
-            desk.Click("Load_SnP_Click", Desk.Data("four.s4p"))
-            desk.AddPair("A", 1, 2)
+        Using desk As Desk = Desk.WithPairs()
             desk.AddTest("imp", "Z", 2, 2, 50)
             Dim saved As String = Path.Combine(desk.Folder, "tests.txt")
             File.WriteAllText(saved, "")

@@ -21,10 +21,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub ABrokenFileIsReportedAndTheEarlierDataStay()
-        Using desk As New Desk()
-            desk.Click("Load_SnP_Click", Desk.Data("four.s4p"))
-            desk.AddPair("A", 1, 2)
-            desk.AddPair("B", 3, 4)
+        Using desk As Desk = Desk.WithPairs()
             desk.AddTest("dd", "SDD", "A", "B")
             desk.Click("Load_SnP_Click", Desk.Data("broken.s2p"))
             Assert.Contains("SnP data import ERROR!", Assert.Single(desk.Messages))
@@ -67,10 +64,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub TakeMeasurementExportsOneColumnPerTest()
-        Using desk As New Desk()
-            desk.Click("Load_SnP_Click", Desk.Data("four.s4p"))
-            desk.AddPair("A", 1, 2)
-            desk.AddPair("B", 3, 4)
+        Using desk As Desk = Desk.WithPairs()
             desk.AddTest("dd", "SDD", "A", "B")
             desk.AddTest("cmrr", "CMRR", "A", "B")
             desk.AddTest("zdd", "ZDD", "A", "A")
