@@ -401,7 +401,8 @@ Partial Public Class SnP_Tool
             Dim Position_of_slash As Integer = InStr(StrReverse(datapath.Text), IO.Path.DirectorySeparatorChar)
 
             ' Takes the text after the last directory separator. For "/x/a.s2p" the reversed
-            ' string has "/" at position 6, giving start 8 - 6 + 2 = 4 and length 5, which is "a.s2p".
+            ' string has "/" at position 6, giving start 8 - 6 + 2 = 4 and length 5, which is
+            ' "a.s2p".
             SnP_Filename = Mid(datapath.Text, Len(datapath.Text) - Position_of_slash + 2, Position_of_slash - 1)
             ' The last three characters, uppercased, pick the dB breakdown below. ".s4p" and
             ' larger files get none.
