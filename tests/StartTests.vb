@@ -8,7 +8,7 @@ Public Class StartTests
             Dim form As SnP_Tool = desk.Form
             Assert.False(form.Load_SnP.Enabled)
             Assert.False(form.TakeMeasurement.Enabled)
-            Assert.Equal(1600, form.Width)
+            Assert.Equal(New Drawing.Size(1600, 700), form.Size)
             Assert.NotEqual("", File.ReadAllText(Path.Combine(desk.Folder, "License.config")))
             Assert.Equal(16, form.TestParameter_Selected.Items.Count)
             Assert.Equal(0, form.Chart1.Series.Count)
