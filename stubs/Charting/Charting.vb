@@ -1,7 +1,7 @@
 ' Stand-in for System.Windows.Forms.DataVisualization.Charting, whose Mono assembly is an empty
 ' shell that throws NotImplementedException. It holds only the members that the form uses, written
-' from those callers; the drawing is handed to ZedGraph. Fonts, colours, legends, tooltips and
-' label formats are kept without effect.
+' from those callers; the drawing is handed to ZedGraph. Fonts, colours, legend settings, tooltips
+' and label formats are kept without effect.
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports System.Drawing
