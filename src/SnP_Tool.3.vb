@@ -197,7 +197,7 @@ Partial Public Class SnP_Tool
     ''' Finds the first row that has any selected cell and records it. The blank new-entry row
     ''' has no DiffPair_list entry, so clicking it clears the prompt.
     ''' </summary>
-    Private Sub DataGridView_DiffPair_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_DiffPair.CellClick
+    Private Sub DataGridView_DiffPair_CellContentClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView_DiffPair.CellMouseClick
         Dim found As Boolean = False
         Dim row As Integer = 0
         For row = 0 To DataGridView_DiffPair.Rows.Count - 1
@@ -225,7 +225,7 @@ Partial Public Class SnP_Tool
     ''' Works like the pair grid handler. TestName_selected is updated only when the clicked row
     ''' has a TestName_list entry.
     ''' </summary>
-    Private Sub DataGridView_TestName_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_TestName.CellClick
+    Private Sub DataGridView_TestName_CellContentClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView_TestName.CellMouseClick
         Dim found As Boolean = False
         Dim row As Integer = 0
         For row = 0 To DataGridView_TestName.Rows.Count - 1

@@ -20,7 +20,7 @@ Public Class ChartTests
             Assert.Equal(3, chart.Series("IL").Points.XValues.Count)
             desk.Plot(1)
             Assert.Equal({"IL", "RL"}, chart.Series.Select(Function(line) line.Name))
-            desk.SelectRow(desk.Form.DataGridView_TestName, 0, "DataGridView_TestName_CellContentClick")
+            desk.ClickRow(desk.Form.DataGridView_TestName, 0)
             desk.Click("Button_Clear1Series_Click")
             Assert.Equal({"RL"}, chart.Series.Select(Function(line) line.Name))
             desk.Click("Button_ClearAllSeries_Click")

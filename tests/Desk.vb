@@ -120,6 +120,19 @@ Friend Class Desk
         Click(handler, Nothing, New DataGridViewCellEventArgs(0, row))
     End Sub
 
+    ''' <summary>
+    ''' Clicks the first cell of a grid row with the left button, passing the press, click and
+    ''' release to the grid in the order the window does.
+    ''' </summary>
+    Public Sub ClickRow(grid As DataGridView, row As Integer)
+        Dim cell As Drawing.Rectangle = grid.GetCellDisplayRectangle(0, row, False)
+        Dim press As New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)
+        For Each name In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
+            GetType(DataGridView).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {press})
+        Next
+        Application.DoEvents()
+    End Sub
+
     Public Sub Plot(row As Integer)
         SelectRow(Form.DataGridView_TestName, row, "DataGridView_TestName_CellContentClick_1")
     End Sub

@@ -21,10 +21,10 @@ Public Class ListTests
             Assert.Equal({"4"}, Items(desk.Form.ComboBox_n))
             desk.AddPair("B", 3, 4)
             Assert.Equal({"A,1,2", "B,3,4"}, Rows(desk.Form.DataGridView_DiffPair))
-            desk.SelectRow(desk.Form.DataGridView_DiffPair, 0, "DataGridView_DiffPair_CellContentClick")
+            desk.ClickRow(desk.Form.DataGridView_DiffPair, 1)
             desk.Click("Button_Remove_DiffPair_Click")
-            Assert.Equal({"B,3,4"}, Rows(desk.Form.DataGridView_DiffPair))
-            Assert.Equal({"1", "2"}, Items(desk.Form.ComboBox_p))
+            Assert.Equal({"A,1,2"}, Rows(desk.Form.DataGridView_DiffPair))
+            Assert.Equal({"3", "4"}, Items(desk.Form.ComboBox_p))
         End Using
     End Sub
 
@@ -75,10 +75,10 @@ Public Class ListTests
             desk.AddTest("dd", "SDD", "A", "B", 75)
             Assert.Equal({"imp,Z,1,1,100,50", "dd,SDD,A,B,75,"}, Rows(form.DataGridView_TestName))
             Assert.Equal({"imp,Z,1,0,1,0,100,50", "dd,SDD,1,2,3,4,75,"}, desk.Signals.Select(Function(row) String.Join(",", row)))
-            desk.SelectRow(form.DataGridView_DiffPair, 1, "DataGridView_DiffPair_CellContentClick")
+            desk.ClickRow(form.DataGridView_DiffPair, 1)
             desk.Click("Button_Remove_DiffPair_Click")
             Assert.Equal({"imp"}, desk.Signals.Select(Function(row) row(0)))
-            desk.SelectRow(form.DataGridView_TestName, 0, "DataGridView_TestName_CellContentClick")
+            desk.ClickRow(form.DataGridView_TestName, 0)
             desk.Click("Button_RemoveTestName_Click")
             Assert.Equal({"dd,SDD,A,B,75,"}, Rows(form.DataGridView_TestName))
             Assert.Empty(desk.Signals)
