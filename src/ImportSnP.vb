@@ -106,9 +106,11 @@ Public Module ImportSnP
                 For j = 1 To NumberOfPorts
                     ReDim Re(data_length - 1)
                     ReDim Im(data_length - 1)
+                    ' Touchstone 2-port lines hold S11 S21 S12 S22; other port counts go row by row.
+                    Dim k As Integer = If(NumberOfPorts = 2, (j - 1) * NumberOfPorts + i, (i - 1) * NumberOfPorts + j)
                     For i_f = 0 To data_length - 1
-                        Dim Re_temp As Double = RILine(i_f)(((i - 1) * NumberOfPorts + j) * 2 - 1)
-                        Dim Im_temp As Double = RILine(i_f)(((i - 1) * NumberOfPorts + j) * 2)
+                        Dim Re_temp As Double = RILine(i_f)(k * 2 - 1)
+                        Dim Im_temp As Double = RILine(i_f)(k * 2)
                         If data_type = 1 Then
                             Re(i_f) = Re_temp
                             Im(i_f) = Im_temp

@@ -116,6 +116,17 @@ Public Class MeasurementTests
         Assert.Equal(im, collection("S1_1").Y.secondaryData(0), 10)
     End Sub
 
+    ' An amplifier: S21 = 0.9-0.1i forward, S12 = 0.05+0.02i back.
+    <Fact>
+    Public Sub ImportReadsTwoPortLinesInTouchstoneOrder()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".s2p")
+        IO.File.WriteAllLines(file, {"# GHz S RI R 50", "1 0.1 0 0.9 -0.1 0.05 0.02 0.2 0", "2 0.1 0 0.9 -0.1 0.05 0.02 0.2 0"})
+        Dim collection As New WaveformCollection, frequency As Double() = Nothing, ports As Integer, z0 As Double
+        Assert.Equal(WaveformErrors.NoError, ImportSnP.ImportSnPFile(file, collection, frequency, ports, z0))
+        Assert.Equal({0.1, 0.9, 0.05, 0.2}, {collection("S1_1").Y.primaryData(0), collection("S2_1").Y.primaryData(0), collection("S1_2").Y.primaryData(0), collection("S2_2").Y.primaryData(0)})
+        Assert.Equal({-0.1, 0.02}, {collection("S2_1").Y.secondaryData(1), collection("S1_2").Y.secondaryData(1)})
+    End Sub
+
     <Fact>
     Public Sub ImportJoinsWrappedLinesAndRefusesBadFiles()
         Dim collection As New WaveformCollection, frequency As Double() = Nothing, ports As Integer, z0 As Double
