@@ -933,6 +933,7 @@ Public Module WaveformSI
         ' Check if we found an index
         If fallingIndex = 0 Then
             returnVoltsTime = Double.NaN
+            Return WaveformErrors.OutOfRange
         End If
 
         ' Find the line equation for y = mx + b between the found index and the

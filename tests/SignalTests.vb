@@ -115,6 +115,14 @@ Public Class SignalTests
         Assert.Equal(WaveformErrors.VoltageTooLarge, WaveformSI.TDTVoltTime(Edge("up", 0, 0.4), time, 6))
     End Sub
 
+    ' A 0 to 1 V ramp never reaches 2 V.
+    <Fact>
+    Public Sub AVoltageThatIsNeverCrossedIsOutOfRangeWithNoTime()
+        Dim time As Double
+        Assert.Equal(WaveformErrors.OutOfRange, WaveformSI.TDTVoltTime(Edge("ramp", 0, 0.5, 1), time, 2))
+        Assert.Equal(Double.NaN, time)
+    End Sub
+
     ' A measured step of half the calibration step is S = 0.5 at every frequency.
     <Fact>
     Public Sub CalcSParameterDividesTheMeasuredByTheCalibrationSpectrum()
