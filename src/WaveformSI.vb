@@ -509,9 +509,8 @@ Public Module WaveformSI
 
         ' Used to try and get into hertz/secs for phase centric waveforms, assume 1 if the frequency information is correct
         Dim timeMultiplier As Double = 1
-        ' The X unit, compared case-insensitively, scales X start and delta to hertz: kHz times
-        ' 1e3, MHz times 1e6, GHz times 1e9; Hz is left as is and any other unit returns
-        ' XDataIncompatible.
+        ' The X unit, compared case-insensitively, scales the X step to hertz: kHz times 1e3, MHz
+        ' times 1e6, GHz times 1e9; Hz is left as is and any other unit returns XDataIncompatible.
         If phaseParameter.X.Units.ToUpper = "HZ" Then
         ElseIf phaseParameter.X.Units.ToUpper = "KHZ" Then
             timeMultiplier = 1000
@@ -523,14 +522,11 @@ Public Module WaveformSI
             Return WaveformErrors.XDataIncompatible
         End If
 
-        phaseParameter.X.Start = timeMultiplier * phaseParameter.X.Start
-        phaseParameter.X.Delta = timeMultiplier * phaseParameter.X.Delta
-
         ' Loops through all of the data and calculates the derivative of the phase
         Dim delayData As Double() = New Double(phaseParameter.Y.NumberPoints - 1) {}
         ' Delay is -dPhase / (360 * dF) seconds, times 1e9 for ns. A phase drop of 36 degrees
         ' across a 100 MHz step gives -(-36) / (360 * 1e8) = 1e-9 s, stored as 1 ns.
-        Dim toDegrees As Double = phaseParameter.X.Delta * 360
+        Dim toDegrees As Double = timeMultiplier * phaseParameter.X.Delta * 360
 
         For i As Integer = 1 To phaseParameter.NumberPoints - 1
             Dim dY As Double = phaseParameter.Y.primaryData(i) - phaseParameter.Y.primaryData(i - 1)
@@ -543,13 +539,9 @@ Public Module WaveformSI
         delayData(phaseParameter.Y.NumberPoints - 1) = delayData(phaseParameter.Y.NumberPoints - 2)
 
         ' Store the group delay information in the return 
-        phaseParameter.Y.primaryData = delayData
-        phaseParameter.Y.primaryUnits = "ns"
-
         ' Get the name of the group delay using FD and removing references to balanced
-        phaseParameter.Y.name = phaseParameter.Y.name.Split("*"c)(0)
-
-        returnWfm = phaseParameter
+        returnWfm = New Waveform(New XData(phaseParameter.X.Units, phaseParameter.X.Start, phaseParameter.X.Delta),
+                                 New YData(phaseParameter.Y.name.Split("*"c)(0), "ns", delayData))
 
         Return WaveformErrors.NoError
     End Function
@@ -588,12 +580,9 @@ Public Module WaveformSI
             Return WaveformErrors.XDataIncompatible
         End If
 
-        phaseParameter.X.Start = timeMultiplier * phaseParameter.X.Start
-        phaseParameter.X.Delta = timeMultiplier * phaseParameter.X.Delta
-
         ' Calculates the derivative of the phase between the first two points
         Dim delayData As Double() = New Double(phaseParameter.Y.NumberPoints - 1) {}
-        Dim toDegrees As Double = phaseParameter.X.Delta * 360
+        Dim toDegrees As Double = timeMultiplier * phaseParameter.X.Delta * 360
 
         ' A phase of 10 degrees at the first point and -26 degrees at the second, 100 MHz apart,
         ' gives -(-36) / (360 * 1e8) * 1e9 = 1 ns.

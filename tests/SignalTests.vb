@@ -75,6 +75,20 @@ Public Class SignalTests
         Assert.Equal(WaveformErrors.XDataIncompatible, WaveformSI.GroupDelayPoint(New Waveform(New XData("THz", 1, 0.1), wfm.Y), delay))
     End Sub
 
+    ' A phase in degrees falling 5.4 degrees every 10 MHz is a delay of 1.5 ns.
+    <Fact>
+    Public Sub GroupDelayKeepsTheAxisOfItsInputAndLeavesTheInputAlone()
+        Dim degrees As Double() = Enumerable.Range(0, 4).Select(Function(k) -5.4 * k).ToArray()
+        Dim wfm As New Waveform(New XData("GHz", 0.01, 0.01), New YData("S21", "Deg", degrees.ToArray()))
+        Dim result As Waveform = Nothing, delay As Double
+        Assert.Equal(WaveformErrors.NoError, WaveformSI.GroupDelay(wfm, result))
+        Assert.Equal(WaveformErrors.NoError, WaveformSI.GroupDelayPoint(wfm, delay))
+        Assert.Equal({"GHz", "0.01", "0.01"}, {result.X.Units, CStr(result.X.Start), CStr(result.X.Delta)})
+        Assert.All(result.Y.primaryData.Concat({delay}), Sub(d) Assert.Equal(1.5, d, 8))
+        Assert.Equal({0.01, 0.01}, {wfm.X.Start, wfm.X.Delta})
+        Assert.Equal(degrees, wfm.Y.primaryData)
+    End Sub
+
     <Fact>
     Public Sub CentralMovingAverageAveragesTheSamplesAroundEachPoint()
         Dim result As Waveform = Nothing
