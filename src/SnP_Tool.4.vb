@@ -178,7 +178,7 @@ Partial Public Class SnP_Tool
     ''' with separator.
     ''' </summary>
     Private Sub Button_Save_DiffPair_Click(sender As Object, e As EventArgs) Handles Button_Save_DiffPair.Click
-        Dim filedialog As New OpenFileDialog
+        Dim filedialog As New SaveFileDialog
         filedialog.InitialDirectory = Directory.GetCurrentDirectory()
         filedialog.Filter = "Select Differential Pair file(*.txt; )|*.txt; "
         ' Cancelling returns without writing anything.
@@ -310,7 +310,7 @@ Partial Public Class SnP_Tool
     ''' with the first row and appending the rest; extra stored fields are not written.
     ''' </summary>
     Private Sub Button_SaveTestName_Click(sender As Object, e As EventArgs) Handles Button_SaveTestName.Click
-        Dim filedialog As New OpenFileDialog
+        Dim filedialog As New SaveFileDialog
         filedialog.InitialDirectory = Directory.GetCurrentDirectory()
         filedialog.Filter = "Select Test Name file(*.txt; )|*.txt; "
         If filedialog.ShowDialog() = DialogResult.OK Then filename_TestName = IO.Path.GetFullPath(filedialog.FileName) Else Return
