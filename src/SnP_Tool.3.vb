@@ -250,14 +250,16 @@ Partial Public Class SnP_Tool
     End Sub
 
     ''' <summary>
-    ''' The guard needs the recorded row to exist in DiffPair_list. List and grid rows are
-    ''' removed at the same index, which relies on the two staying in the same order. Tests that
-    ''' named the removed pair stay in TestName_list, but updateSignalList drops them.
+    ''' The guard needs a recorded row that exists in DiffPair_list; a delete clears the record,
+    ''' so the next delete needs a new click. List and grid rows are removed at the same index,
+    ''' which relies on the two staying in the same order. Tests that named the removed pair stay
+    ''' in TestName_list, but updateSignalList drops them.
     ''' </summary>
     Private Sub Button_Remove_DiffPair_Click(sender As Object, e As EventArgs) Handles Button_Remove_DiffPair.Click
-        If Not DiffPair_list.Count < DiffPair_row_selected + 1 Then
+        If DiffPair_row_selected > -1 And Not DiffPair_list.Count < DiffPair_row_selected + 1 Then
             DiffPair_list.RemoveAt(DiffPair_row_selected)
             DataGridView_DiffPair.Rows.RemoveAt(DiffPair_row_selected)
+            DiffPair_row_selected = -1
             DataGridView_DiffPair.Refresh()
         Else
             Exit Sub
@@ -427,13 +429,14 @@ Partial Public Class SnP_Tool
 
     ''' <summary>
     ''' Removes the test at the recorded row from both the list and the grid, which relies on
-    ''' the two staying in the same order. Then it rebuilds the signals so the removed test
-    ''' drops out.
+    ''' the two staying in the same order, and clears the record. Then it rebuilds the signals so
+    ''' the removed test drops out.
     ''' </summary>
     Private Sub Button_RemoveTestName_Click(sender As Object, e As EventArgs) Handles Button_RemoveTestName.Click
-        If Not TestName_list.Count < TestName_row_selected + 1 Then
+        If TestName_row_selected > -1 And Not TestName_list.Count < TestName_row_selected + 1 Then
             TestName_list.RemoveAt(TestName_row_selected)
             DataGridView_TestName.Rows.RemoveAt(TestName_row_selected)
+            TestName_row_selected = -1
             DataGridView_TestName.Refresh()
         Else
             Exit Sub

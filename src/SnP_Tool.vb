@@ -70,7 +70,7 @@ Partial Public Class SnP_Tool
     Dim Signal() As String
     Dim Signal_list As New List(Of String())
     Dim DiffPair_list As New List(Of String())
-    Dim DiffPair_row_selected As Integer
+    Dim DiffPair_row_selected As Integer = -1
     Dim TestName_list As New List(Of String())
     ''' <summary>
     ''' -1 together with an empty name stands for no test row currently selected.

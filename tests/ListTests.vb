@@ -79,6 +79,7 @@ Public Class ListTests
             Assert.Equal({"imp"}, desk.Signals.Select(Function(row) row(0)))
             desk.ClickRow(form.DataGridView_TestName, 0)
             desk.Click("Button_RemoveTestName_Click")
+            desk.Click("Button_RemoveTestName_Click")
             Assert.Equal({"dd,SDD,A,B,75,"}, Rows(form.DataGridView_TestName))
             Assert.Empty(desk.Signals)
         End Using
