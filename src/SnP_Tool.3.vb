@@ -42,9 +42,8 @@ Partial Public Class SnP_Tool
                     Exit Sub
                 End If
             Next
-            ' The digit test reads the untrimmed text, so a leading space lets a name that
-            ' starts with a digit through, because the name is trimmed only when stored.
-            If Not "1234567890".IndexOf(TextBox_PairName.Text.First().ToString()) < 0 Then
+            ' The digit test reads the name as it is stored, trimmed.
+            If Not "1234567890".IndexOf(TextBox_PairName.Text.Trim().FirstOrDefault()) < 0 Then
                 MsgBox("Differential Pair Name could not start by number", MsgBoxStyle.OkOnly)
                 Exit Sub
             End If
