@@ -171,7 +171,7 @@ Partial Public Class SnP_Tool
     ''' the positive one, so with 4 ports, pair (1,2) and positive 3, it holds only 4.
     ''' </summary>
     Private Sub ComboBox_p_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox_p.SelectedIndexChanged, ComboBox_p.TextChanged
-        Dim previousIndex As Integer = ComboBox_n.SelectedIndex
+        Dim previousPort As Object = ComboBox_n.SelectedItem
         Dim positivePort As Integer = CInt(ComboBox_p.SelectedItem)
         ComboBox_n.Items.Clear()
         ComboBox_n.Text = ""
@@ -183,13 +183,9 @@ Partial Public Class SnP_Tool
             If positivePort = port Then used = True
             If Not used Then ComboBox_n.Items.Add(port)
         Next
-        ' Keeps the previous negative choice by index, not by value. If the shorter list no
-        ' longer has that index, the selection is cleared.
-        If previousIndex < ComboBox_n.Items.Count Then
-            ComboBox_n.SelectedIndex = previousIndex
-        Else
-            ComboBox_n.SelectedIndex = -1
-        End If
+        ' Keeps the previous negative port if the new list still offers it; otherwise the
+        ' selection is cleared.
+        ComboBox_n.SelectedItem = previousPort
     End Sub
 
     ''' <summary>
