@@ -76,7 +76,7 @@ Partial Public Class SnP_Tool
             Next
             If Not used Then ComboBox_p.Items.Add(port)
         Next
-        updateTestPairList()
+        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged_1(sender, e) Else updateTestPairList()
         updateSignalList()
     End Sub
 
@@ -270,7 +270,7 @@ Partial Public Class SnP_Tool
             Next
             If Not used Then ComboBox_p.Items.Add(port)
         Next
-        updateTestPairList()
+        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged_1(sender, e) Else updateTestPairList()
         updateSignalList()
     End Sub
 

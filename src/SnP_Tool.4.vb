@@ -301,7 +301,7 @@ Partial Public Class SnP_Tool
         Next
 
         ' Called only after the pair list and port choices are rebuilt.
-        updateTestPairList()
+        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged_1(sender, e) Else updateTestPairList()
         updateSignalList()
     End Sub
 
