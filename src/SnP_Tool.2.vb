@@ -164,9 +164,9 @@ Partial Public Class SnP_Tool
 
                     time_sample = Tpulse / (50 * 1000)
 
-                    WaveformSI.SDomainToTimeReflected(tempTCCwfc, time_sample, risetime, T11start, T11End, T11prestend, Tpulse / 2 + T11prestend, TimeReturnType.Rho, "TCC11", 90, 10, ReflectedWFC, Zref * 2, 0)
-                    ' Here the reflection step uses Zref * 2 but the ohms conversion uses Zref /
-                    ' 2.
+                    WaveformSI.SDomainToTimeReflected(tempTCCwfc, time_sample, risetime, T11start, T11End, T11prestend, Tpulse / 2 + T11prestend, TimeReturnType.Rho, "TCC11", 90, 10, ReflectedWFC, Zref / 2, 0)
+                    ' The common-mode reference is half of Zref, so Zref / 2 goes to both
+                    ' conversions.
                     WaveformSI.volts_to_ohms(ReflectedWFC, CInt(1 * 10 ^ -9 / time_sample), ZWFC_Single, 1, Zref / 2, 0.9)
                     ZWFC_Single.Y.name = testname
                     ZWFC_Single.Y.primaryUnits = "Ohm"
