@@ -326,7 +326,7 @@ Partial Public Class SnP_Tool
     Private Sub chart1_zoom(sender As Object, e As MouseEventArgs) Handles Chart1.MouseWheel
         Dim xmin As Object = -2
         Dim xmax As Object = 80000
-        If Chart1.ChartAreas(0).AxisY.Minimum.ToString.ToUpper = "nan" Then
+        If Chart1.ChartAreas(0).AxisY.Minimum.ToString.ToUpper = "NAN" Then
             Exit Sub
         End If
         Dim x_zoom As Double
@@ -424,12 +424,11 @@ Partial Public Class SnP_Tool
             ' folder.
             Dim path As String = Directory.GetCurrentDirectory() + "\"
             Dim full_name As String = path & figure_name
-            ' Any failure here, including Chart_X still being Nothing, ends in the empty Catch
-            ' without a message.
+            ' Any failure here, such as a folder that cannot be written, is shown by the Catch.
             Chart_X.SaveImage(full_name, System.Drawing.Imaging.ImageFormat.Png)
             MsgBox("Figure Saved:" + Chr(13) + Chr(13) + full_name)
         Catch ex As Exception
-
+            MsgBox("Figure Save ERROR!" + Chr(13) + Chr(13) + ex.Message)
         End Try
 
 
