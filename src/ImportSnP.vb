@@ -31,7 +31,7 @@ Public Module ImportSnP
                         freq_mult = 1000
                     ElseIf InStr(lines(ii).ToUpper, "GHZ") Then
                         freq_mult = 1
-                    Else 'Hz
+                    ElseIf InStr(lines(ii).ToUpper, "HZ") Then 'Hz; no unit stays GHz
                         freq_mult = 1000000000
                     End If
                     If InStr(lines(ii).ToUpper, "RI") Then
@@ -40,13 +40,14 @@ Public Module ImportSnP
                         data_type = 2
                     ElseIf InStr(lines(ii).ToUpper, "MA") Or InStr(lines(ii).ToUpper, "LIN") Then
                         data_type = 3
-                    Else
-                        data_type = 4
+                    Else 'no format keyword: MA
+                        data_type = 3
                     End If
                     lines(ii) = lines(ii).Replace(vbTab.ToString, " ")
                     lines(ii) = Trim(lines(ii))
                     Dim option_items() As String = lines(ii).Split()
-                    z0_value = CInt(option_items(lines(ii).Split().Length - 1))
+                    'no "R <value>" part: 50 ohms
+                    z0_value = If(IsNumeric(option_items(lines(ii).Split().Length - 1)), CInt(option_items(lines(ii).Split().Length - 1)), 50)
                 End If
                 ii = ii + 1
             End While

@@ -106,6 +106,8 @@ Public Class MeasurementTests
     <InlineData("# kHz S MA R 75", "2000000 0.5 90", 75, 0, 0.5)>
     <InlineData("# MHz S DB R 50", "2000 -20 180", 50, -0.1, 0)>
     <InlineData("# GHz S RI R 50", "2 1 0", 50, 1, 0)>
+    <InlineData("# S MA R 50", "2 0.5 90", 50, 0, 0.5)>
+    <InlineData("# GHz S R 75", "2 0.5 90", 75, 0, 0.5)>
     Public Sub ImportReadsEachFormatUnitAndZ0(optionLine As String, dataLine As String, z0 As Double, re As Double, im As Double)
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".s1p")
         IO.File.WriteAllLines(file, {"! one port", optionLine, dataLine, dataLine})
