@@ -58,6 +58,7 @@ Public Class SignalTests
         Assert.Equal(0.05, result.Y.primaryData(0), 4)
         Assert.Equal(WaveformErrors.InvalidNumBalancedPorts, WaveformSI.CalcBalancedData(collection, {1, 2, 3}, BalMeasurement.Sdd21, FrequencyReturnType.RealImag, "x", result))
         Assert.Equal(WaveformErrors.PortDoesNotExist, WaveformSI.CalcBalancedData(collection, {1, 2, 3, 5}, BalMeasurement.Sdd21, FrequencyReturnType.RealImag, "x", result))
+        Assert.Equal(32, [Enum].GetValues(GetType(BalMeasurement)).Cast(Of Integer)().Distinct().Count())
     End Sub
 
     ' A phase falling 36 degrees every 100 MHz is a delay of 1 ns.
