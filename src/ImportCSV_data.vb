@@ -7,14 +7,15 @@ Public Module ImportCSV_data
         Dim ii As Long = 0
         Dim Read_line As String
 
-        Dim lines() As String = IO.File.ReadAllLines(filename)
+        ' Blank lines, such as one at the end of the file, hold no point.
+        Dim lines() As String = IO.File.ReadAllLines(filename).Where(Function(line) line.Trim() <> "").ToArray()
         numberofpoints = (lines.Length - 1)
 
         Read_line = lines(0)
 
         For ii = 0 To Read_line.Length
             Read_line = Read_line.Replace(" ", "")
-            Read_line = Read_line.Replace(Delimiter.ToString, " ")
+            Read_line = Read_line.Replace(Delimiter.ToString, ",")
         Next
         Xunit = Read_line
         Xunit = Xunit.Substring(0, Xunit.IndexOf(","))

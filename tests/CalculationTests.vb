@@ -68,6 +68,9 @@ Public Class CalculationTests
         Assert.Equal({"ns", "Volt", "V"}, {xUnit, yUnit, name})
         Assert.Equal({0.0, 1.0, 3.0}, {start, stepSize, count})
         Assert.Equal({1.0, 2.0, 4.0}, wfm.Y.primaryData)
+        IO.File.WriteAllText(file, "Time (ns)" & vbTab & "V (Volt)" & vbLf & "0" & vbTab & "1" & vbLf & "1" & vbTab & "2" & vbLf & vbLf)
+        Assert.Equal(WaveformErrors.NoError, ImportCSV_data.ImportCSV(file, wfm, xUnit, yUnit, name, start, stepSize, count))
+        Assert.Equal({"ns", "Volt", "V", "2"}, {xUnit, yUnit, name, CStr(count)})
         IO.File.WriteAllText(file, vbTab & "a,b " & vbCrLf & " c")
         Dim lines As String() = Nothing
         Assert.True(ImportTXT_data.ImportTXT(file, lines))
