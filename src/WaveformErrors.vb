@@ -14,11 +14,7 @@ Public Enum WaveformErrors
     NotComplex
     XDataIncompatible
     YDataIncompatible = 11
-    ''' <summary>
-    ''' This name and YDataIncompatible both hold 11, so a code of 11 matches either, and
-    ''' InvalidName follows at 12.
-    ''' </summary>
-    InvalidNumPoints = 11
+    InvalidNumPoints
     InvalidName
     IncompatibleRealImagException
     SParameterMissing

@@ -13,7 +13,7 @@ Public Class CollectionTests
         Assert.Equal(WaveformErrors.InvalidName, collection.Add(Desk.Wave("a", 0, 1, {1, 2})))
         Assert.Equal(WaveformErrors.XDataIncompatible, collection.Add(Desk.Wave("b", 0, 2, {1, 2})))
         Assert.Equal(WaveformErrors.XDataIncompatible, collection.Add(New Waveform(New XData("Hz", 0, 1), New YData("b", "V", {1.0, 2.0}))))
-        Assert.Equal(WaveformErrors.InvalidNumPoints, collection.Add(Desk.Wave("b", 0, 1, {1, 2, 3})))
+        Assert.Equal("InvalidNumPoints", collection.Add(Desk.Wave("b", 0, 1, {1, 2, 3})).ToString())
         Assert.Equal(WaveformErrors.NoError, collection.Add(Desk.Wave("b", 0, 1, {3, 4})))
         Assert.Equal({"a", "b"}, collection.WaveformNames)
         Assert.Equal({3.0, 4.0}, collection(1).Y.primaryData)
