@@ -242,7 +242,7 @@ Public Module WaveformSI
         '      ---* ------------------------------------------------------------- 
         '       Vs                                  Vs
         '
-        For ii As Integer = 0 To Vs.Length - 1
+        For ii As Integer = 0 To Vs.Length - 2
             ' Writes Vs bin ii + 1 into Vp index 2 * (ii + 1), e.g. Vs(1) to Vp(2) and Vs(2) to
             ' Vp(4), so even indices carry the N-point spectrum and odd indices keep the 2N-point
             ' values.

@@ -36,7 +36,7 @@ Namespace ILNumerics
     ''' <summary>
     ''' A matrix of Double or complex values, stored column by column. A plain array widens to a
     ''' column and a single value to a 1x1 array. Writing past the end grows the array with zero
-    ''' cells; reading past the end by linear index answers zero.
+    ''' cells.
     ''' </summary>
     Public Class ILArray(Of TValue)
         Implements IEnumerable(Of TValue)
@@ -85,11 +85,9 @@ Namespace ILNumerics
         End Function
 
         ''' <summary>
-        ''' Column-major linear index. One past the end answers zero: NicolsonGans reads Vs there in
-        ''' its last turn and writes it one past the end of Vp, which grows by that zero cell.
+        ''' Column-major linear index.
         ''' </summary>
         Public Function GetValue(index As Integer) As TValue
-            If index >= data.Length Then Return Nothing
             Return data(index)
         End Function
 
