@@ -116,7 +116,9 @@ Public Class Waveform
         If xValueIndex Mod 1 = 0 Then
             yValueAtXValue = Y.primaryData(xValueIndex)
         Else
-            xValueAtPoint = Math.Floor(xValueIndex)
+            ' The last sample's x can divide to just above the last index; it then interpolates
+            ' from the pair before it.
+            xValueAtPoint = Math.Min(Math.Floor(xValueIndex), NumberPoints - 2)
             ' With index 2.5 the result is y(2) + (y(3) - y(2)) * 0.5, the midpoint of the two
             ' samples.
             yValueAtXValue = Y.primaryData(xValueAtPoint) + _

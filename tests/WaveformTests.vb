@@ -14,6 +14,10 @@ Public Class WaveformTests
         Assert.Equal(WaveformErrors.NoError, Ramp.Slice(15, 42, sliced))
         Assert.Equal(20, sliced.X.Start)
         Assert.Equal({20.0, 30.0, 40.0}, sliced.Y.primaryData)
+        Dim tenths As Waveform = Desk.Wave("t", 0.1, 0.1, {1, 2, 3})
+        tenths.XValueAtDiscretePoint(2, x)
+        Assert.Equal(WaveformErrors.NoError, tenths.YValueInterpolated(x, y))
+        Assert.Equal(3, y, 10)
     End Sub
 
     <Fact>
