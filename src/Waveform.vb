@@ -234,7 +234,7 @@ Public Class Waveform
         Dim yPrimarySlicedRange = Y.primaryData.Skip(indexStart).Take(indexStop - indexStart + 1).ToArray
         Dim minValue = yPrimarySlicedRange.Min
 
-        xValueIndex = Array.IndexOf(Y.primaryData, minValue)
+        xValueIndex = Array.IndexOf(Y.primaryData, minValue, indexStart)
         yMinInRange = minValue
         Return WaveformErrors.NoError
     End Function
@@ -297,7 +297,7 @@ Public Class Waveform
         Dim yPrimarySlicedRange = Y.primaryData.Skip(indexStart).Take(indexStop - indexStart + 1).ToArray
         Dim maxValue = yPrimarySlicedRange.Max
 
-        xValueIndex = Array.IndexOf(Y.primaryData, maxValue)
+        xValueIndex = Array.IndexOf(Y.primaryData, maxValue, indexStart)
         yMaxInRange = maxValue
         Return WaveformErrors.NoError
     End Function

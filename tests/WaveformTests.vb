@@ -42,6 +42,8 @@ Public Class WaveformTests
         wfm.YMax(index, value) : Assert.Equal({5.0, 9.0}, {index, value})
         wfm.YMax(0.0, 4.0, value) : Assert.Equal(5, value)
         wfm.YMin(2.0, 7.0, value) : Assert.Equal(1, value)
+        wfm.YMin(2.0, 7.0, index, value) : Assert.Equal({3.0, 1.0}, {index, value})
+        wfm.YMax(3.0, 3.0, index, value) : Assert.Equal({3.0, 1.0}, {index, value})
         wfm.YAverage(value) : Assert.Equal(3.875, value)
         wfm.YAverage(1.0, 3.0, value) : Assert.Equal(2, value)
         wfm.YAverage(4, 5, value) : Assert.Equal(7, value)
