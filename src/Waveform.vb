@@ -697,8 +697,9 @@ Public Class Waveform
                 For i = 0 To wfm.NumberPoints - 1
                     ' Principal complex square root: real = sqrt((a + |z|)/2), imag = b / (2 *
                     ' real); e.g. 3 + 4j gives |z| = 5, real 2 and imag 1, and (2 + j)^2 = 3 + 4j.
+                    ' A real part of 0 leaves b = 0 and a <= 0, whose root is sqrt(-a) j.
                     sqrt_Real(i) = Math.Sqrt(0.5 * wfm.Y.primaryData(i) + 0.5 * Math.Sqrt(wfm.Y.primaryData(i) ^ 2 + wfm.Y.secondaryData(i) ^ 2))
-                    sqrt_Imag(i) = wfm.Y.secondaryData(i) / (2 * sqrt_Real(i))
+                    sqrt_Imag(i) = If(sqrt_Real(i) = 0, Math.Sqrt(-wfm.Y.primaryData(i)), wfm.Y.secondaryData(i) / (2 * sqrt_Real(i)))
                 Next
                 Return New Waveform(wfm.X, New YData("Sqrt_" & wfm.Y.name, wfm.Y.primaryUnits, sqrt_Real, wfm.Y.secondaryUnits, sqrt_Imag))
             Else

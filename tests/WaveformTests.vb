@@ -67,6 +67,7 @@ Public Class WaveformTests
         check(a + 1, 2, 2)
         check(b \ 0, 2, 1)
         check(b ^ 0.5, 2, 1)
+        check(Desk.Wave("n", 0, 1, {-4}, {0}) ^ 0.5, 0, 2)
         Assert.Equal({4.0, 3.0}, (5 - Desk.Wave("r", 0, 1, {1, 2})).Y.primaryData)
         Assert.Equal({10.0, 100.0}, (10 ^ Desk.Wave("r", 0, 1, {1, 2})).Y.primaryData)
         Assert.Throws(Of NotImplementedException)(Function() b ^ 2)
