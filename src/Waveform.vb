@@ -380,7 +380,11 @@ Public Class Waveform
                 dataAddedSecondary(index) = wfm1.Y.secondaryData(index) + wfm2.Y.secondaryData(index)
             End If
         Next
-        ' The result takes its x units and y units from wfm1 and names itself "name1+name2".
+        ' The result takes its x units and y units from wfm1 and names itself "name1+name2"; as
+        ' with subtraction, it carries secondary data only when both inputs have it.
+        If wfm1.Y.secondaryData Is Nothing Or wfm2.Y.secondaryData Is Nothing Then
+            Return New Waveform(New XData(wfm1.X.Units, wfm1.X.Start, wfm1.X.Delta), New YData(wfm1.Y.name + "+" + wfm2.Y.name, wfm1.Y.primaryUnits, dataAddedPrimary))
+        End If
         Return New Waveform(New XData(wfm1.X.Units, wfm1.X.Start, wfm1.X.Delta),
                             New YData(wfm1.Y.name + "+" + wfm2.Y.name, wfm1.Y.primaryUnits, dataAddedPrimary, wfm1.Y.secondaryUnits, dataAddedSecondary))
     End Operator
