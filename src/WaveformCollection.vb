@@ -257,14 +257,14 @@ Public Class WaveformCollection
             ' Each x value is recomputed as Start + Delta * i; the format gives seven significant
             ' digits and shows the exponent sign only when negative, e.g. 2.5e-10 becomes
             ' "2.500000E-10".
-            writer.Write((X.Start + X.Delta * i).ToString("0.000000E-00"))
+            writer.Write((X.Start + X.Delta * i).ToString("0.000000E-00", Globalization.CultureInfo.InvariantCulture))
             For Each name As String In wfmNames
                 Dim Wfm As Waveform = Me.Item(name)
                 ' Indexing by i up to NumberPoints - 1 relies on every waveform having the same
                 ' number of points as item 0.
-                writer.Write("," & Wfm.Y.primaryData(i).ToString("0.000000E-00"))
+                writer.Write("," & Wfm.Y.primaryData(i).ToString("0.000000E-00", Globalization.CultureInfo.InvariantCulture))
                 If Not IsNothing(Wfm.Y.secondaryData) Then
-                    writer.Write("," & Wfm.Y.secondaryData(i).ToString("0.000000E-00"))
+                    writer.Write("," & Wfm.Y.secondaryData(i).ToString("0.000000E-00", Globalization.CultureInfo.InvariantCulture))
                 End If
             Next
             writer.WriteLine()
@@ -309,10 +309,10 @@ Public Class WaveformCollection
         ' selected waveform.
         writer.WriteLine()
         For i As Integer = 0 To NumberPoints - 1
-            writer.Write((X.Start + X.Delta * i).ToString("0.000000E-00"))
+            writer.Write((X.Start + X.Delta * i).ToString("0.000000E-00", Globalization.CultureInfo.InvariantCulture))
             For Each name As String In wfmNames
                 Dim Wfm As Waveform = Me.Item(name)
-                writer.Write("," & Wfm.Y.primaryData(i).ToString("0.000000E-00"))
+                writer.Write("," & Wfm.Y.primaryData(i).ToString("0.000000E-00", Globalization.CultureInfo.InvariantCulture))
             Next
             writer.WriteLine()
         Next
@@ -467,9 +467,10 @@ Public Class WaveformCollection
 
             'extract the data into a nested array and add to allData Dictionary
             For Each line As String In allLines.Skip(1)
-                ' Each data row is split on commas and converted with CDbl; a non-numeric or blank
-                ' cell throws, which the Catch turns into InvalidFileData.
-                allDataList.Add(Array.ConvertAll(line.Split(","c), Function(item) CDbl(item)))
+                ' Each data row is split on commas and read with a decimal point, as the exports
+                ' write it; a non-numeric or blank cell throws, which the Catch turns into
+                ' InvalidFileData.
+                allDataList.Add(Array.ConvertAll(line.Split(","c), Function(item) Double.Parse(item, Globalization.CultureInfo.InvariantCulture)))
             Next
 
             'Loop through the headers and fill up the allData Dictionary

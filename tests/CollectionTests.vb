@@ -25,25 +25,32 @@ Public Class CollectionTests
         Assert.Same(WaveformExceptions.ErrorCodeConcat, Assert.ThrowsAny(Of Exception)(Function() collection & collection))
     End Sub
 
+    ' The files keep a decimal point under a culture that writes a decimal comma.
     <Fact>
     Public Sub CsvExportsReadBack()
-        Dim collection As New WaveformCollection
-        collection.Add(Desk.Wave("S21", 0.1, 0.1, {0.5, 0.25}, {-0.5, 0.125}))
-        collection.Add(Desk.Wave("V", 0.1, 0.1, {1.5, 2.5}))
-        Dim file As String = Scratch(".csv")
-        Assert.Equal(WaveformErrors.NoError, collection.ExportCSV(file))
-        Dim imported As WaveformCollection = Nothing
-        Assert.Equal(WaveformErrors.NoError, WaveformCollection.ImportCSV(file, imported))
-        Assert.Equal({"S21", "V"}, imported.WaveformNames)
-        Assert.Equal({"GHz", "Real", "Imag"}, {imported.X.Units, imported("S21").Y.primaryUnits, imported("S21").Y.secondaryUnits})
-        Assert.Equal(0.1, imported.X.Delta, 10)
-        Assert.Equal({-0.5, 0.125}, imported("S21").Y.secondaryData)
-        Assert.Equal({1.5, 2.5}, imported("V").Y.primaryData)
-        collection.ExportCSV_Mag(file)
-        Assert.Equal({"X Values (GHz),S21 (Real),V (V)", "1.000000E-01,5.000000E-01,1.500000E00"}, IO.File.ReadAllLines(file).Take(2))
-        Assert.Equal(WaveformErrors.WaveformCollectionEmpty, New WaveformCollection().ExportCSV(Scratch(".csv")))
-        IO.File.WriteAllText(file, "X,Y" & vbLf & "1,a")
-        Assert.Equal(WaveformErrors.InvalidFileData, WaveformCollection.ImportCSV(file, imported))
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim collection As New WaveformCollection
+            collection.Add(Desk.Wave("S21", 0.1, 0.1, {0.5, 0.25}, {-0.5, 0.125}))
+            collection.Add(Desk.Wave("V", 0.1, 0.1, {1.5, 2.5}))
+            Dim file As String = Scratch(".csv")
+            Assert.Equal(WaveformErrors.NoError, collection.ExportCSV(file))
+            Dim imported As WaveformCollection = Nothing
+            Assert.Equal(WaveformErrors.NoError, WaveformCollection.ImportCSV(file, imported))
+            Assert.Equal({"S21", "V"}, imported.WaveformNames)
+            Assert.Equal({"GHz", "Real", "Imag"}, {imported.X.Units, imported("S21").Y.primaryUnits, imported("S21").Y.secondaryUnits})
+            Assert.Equal(0.1, imported.X.Delta, 10)
+            Assert.Equal({-0.5, 0.125}, imported("S21").Y.secondaryData)
+            Assert.Equal({1.5, 2.5}, imported("V").Y.primaryData)
+            collection.ExportCSV_Mag(file)
+            Assert.Equal({"X Values (GHz),S21 (Real),V (V)", "1.000000E-01,5.000000E-01,1.500000E00"}, IO.File.ReadAllLines(file).Take(2))
+            Assert.Equal(WaveformErrors.WaveformCollectionEmpty, New WaveformCollection().ExportCSV(Scratch(".csv")))
+            IO.File.WriteAllText(file, "X,Y" & vbLf & "1,a")
+            Assert.Equal(WaveformErrors.InvalidFileData, WaveformCollection.ImportCSV(file, imported))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
