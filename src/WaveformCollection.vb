@@ -63,13 +63,12 @@ Public Class WaveformCollection
             MyBase.Add(wfm.Y.name, wfm)
             Return WaveformErrors.NoError
         End If
-        ' Delta and the magnitude of Start must each lie within a relative 1e-5 band around the
-        ' incoming values: for an incoming delta of 1e-9, anything from 0.99999e-9 to 1.00001e-9
-        ' passes. A Start of 0 leaves a zero-width band, so it must match exactly. Because Start
-        ' is compared by absolute value, -2 and 2 pass. Units are compared ordinally and
-        ' case-sensitively, so "Hz" and "hz" are rejected.
-        If X.Delta < wfm.X.Delta - wfm.X.Delta * 0.00001 OrElse X.Delta > wfm.X.Delta + wfm.X.Delta * 0.00001 OrElse
-        Math.Abs(X.Start) < Math.Abs(wfm.X.Start) - Math.Abs(wfm.X.Start) * 0.00001 OrElse Math.Abs(X.Start) > Math.Abs(wfm.X.Start) + Math.Abs(wfm.X.Start) * 0.00001 OrElse
+        ' Delta and Start must each lie within a relative 1e-5 band around the incoming values:
+        ' for an incoming delta of 1e-9, anything from 0.99999e-9 to 1.00001e-9 passes. A Start of
+        ' 0 leaves a zero-width band, so it must match exactly, and -2 and 2 differ. Units are
+        ' compared ordinally and case-sensitively, so "Hz" and "hz" are rejected.
+        If X.Delta < wfm.X.Delta - Math.Abs(wfm.X.Delta) * 0.00001 OrElse X.Delta > wfm.X.Delta + Math.Abs(wfm.X.Delta) * 0.00001 OrElse
+        X.Start < wfm.X.Start - Math.Abs(wfm.X.Start) * 0.00001 OrElse X.Start > wfm.X.Start + Math.Abs(wfm.X.Start) * 0.00001 OrElse
         Not String.Equals(X.Units, wfm.X.Units) Then Return WaveformErrors.XDataIncompatible
         If Not NumberPoints = wfm.NumberPoints Then Return WaveformErrors.InvalidNumPoints
         ' Appending at the end keeps index order equal to insertion order, which the exports rely
