@@ -522,7 +522,7 @@ Public Class WaveformCollection
                 Dim pyArrayData() As Double = allData(pyDataKey)
 
                 'this will always be the last one so we don't need to check if a secondary actually exists
-                collection.Add(New Waveform(New XData(units, start, delta), New YData(name, py_unitsString, pyArrayData)))
+                If collection.Add(New Waveform(New XData(units, start, delta), New YData(name, py_unitsString, pyArrayData))) <> WaveformErrors.NoError Then Return WaveformErrors.InvalidFileData
             Else ' not the last pair
 
                 'there are two pairs
@@ -557,11 +557,11 @@ Public Class WaveformCollection
                 End If
 
                 If IsNothing(qyArrayData) Then
-                    collection.Add(New Waveform(New XData(units, start, delta), New YData(name, py_unitsString, pyArrayData)))
+                    If collection.Add(New Waveform(New XData(units, start, delta), New YData(name, py_unitsString, pyArrayData))) <> WaveformErrors.NoError Then Return WaveformErrors.InvalidFileData
                 Else
                     ' The combined waveform carries both units strings, so ExportCSV writes it
                     ' back as two same-named columns that this pairing rule rejoins.
-                    collection.Add(New Waveform(New XData(units, start, delta), New YData(name, py_unitsString, pyArrayData, qy_unitsString, qyArrayData)))
+                    If collection.Add(New Waveform(New XData(units, start, delta), New YData(name, py_unitsString, pyArrayData, qy_unitsString, qyArrayData))) <> WaveformErrors.NoError Then Return WaveformErrors.InvalidFileData
                 End If
             End If
         Next
