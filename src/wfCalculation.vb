@@ -263,7 +263,9 @@ Module wfCalculation
         If ms < 0 Or ms > 1000000.0 Then
         End If
         startingTicks = CInt(Environment.TickCount)
-        While Environment.TickCount < startingTicks + ms
+        ' The elapsed ticks are taken modulo 2^32, so the count wrapping past its maximum neither
+        ' overflows nor ends the wait early.
+        While ((CLng(Environment.TickCount) - startingTicks) And &HFFFFFFFFL) < ms
         End While
     End Sub
 End Module
