@@ -23,6 +23,9 @@ Friend Class Desk
         If licence IsNot Nothing Then File.WriteAllText("License.config", licence)
         AddHandler Application.Idle, AddressOf Answer
         Form = New SnP_Tool()
+        ' Mono would otherwise open the file dialog in the last folder kept in ~/.mono, where
+        ' Open does nothing once that folder is gone.
+        Form.OpenFileDialog1.InitialDirectory = Folder
     End Sub
 
     ''' <summary>
