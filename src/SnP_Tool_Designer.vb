@@ -1,4 +1,0 @@
-Partial Class SnP_Tool
-    Inherits System.Windows.Forms.Form
-
-End Class
