@@ -47,10 +47,10 @@ Partial Public Class SnP_Tool
 
         ' Entry fields are text and are converted implicitly: 2 to 5 are 1-based port numbers, 6
         ' is the reference impedance and 7 is an optional resolution in picoseconds.
-        Dim i_sig_p As Integer = Signal_list(test_index)(2)
-        Dim i_ref_p As Integer = Signal_list(test_index)(3)
-        Dim i_sig_n As Integer = Signal_list(test_index)(4)
-        Dim i_ref_n As Integer = Signal_list(test_index)(5)
+        Dim port1Pos As Integer = Signal_list(test_index)(2)
+        Dim port1Neg As Integer = Signal_list(test_index)(3)
+        Dim port2Pos As Integer = Signal_list(test_index)(4)
+        Dim port2Neg As Integer = Signal_list(test_index)(5)
         Dim re_Z As Double = Signal_list(test_index)(6)
         ' Default resolution is 50 ps; a field 7 of "20" gives 2.0E-11, and text that fails to
         ' convert leaves the default in place.
@@ -77,8 +77,8 @@ Partial Public Class SnP_Tool
             Dim tdr_Deltatime As Double
             If Test_parameter = "Z" Then
                 Dim fd_s As New Waveform
-                ' Row i_sig_p, column i_sig_n; with 4 ports, ports 1 and 3 give (0*4)+2 = 2.
-                Dim idx_sd As Integer = (i_sig_p - 1) * NumberOfPorts + i_sig_n - 1
+                ' Row port1Pos, column port2Pos; with 4 ports, ports 1 and 3 give (0*4)+2 = 2.
+                Dim idx_sd As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 fd_s = SnPWFC(idx_sd)
                 Dim deltaT As Double = fd_s.X.Delta
                 ' Example: a frequency step of 0.01 gives fs = 1/0.01*1e-9 = 1e-7, so
@@ -97,20 +97,20 @@ Partial Public Class SnP_Tool
             ElseIf Test_parameter = "ZDD" Then
 
                 Dim fd_s11 As New Waveform
-                Dim idx_sd As Integer = (i_sig_p - 1) * NumberOfPorts + i_sig_n - 1
+                Dim idx_sd As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 fd_s11 = SnPWFC(idx_sd)
 
                 Dim fd_s12 As New Waveform
-                idx_sd = (i_ref_p - 1) * NumberOfPorts + i_sig_n - 1
+                idx_sd = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                 fd_s12 = SnPWFC(idx_sd)
 
 
                 Dim fd_s21 As New Waveform
-                idx_sd = (i_sig_p - 1) * NumberOfPorts + i_ref_n - 1
+                idx_sd = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                 fd_s21 = SnPWFC(idx_sd)
 
                 Dim fd_s22 As New Waveform
-                idx_sd = (i_ref_p - 1) * NumberOfPorts + i_ref_n - 1
+                idx_sd = (port1Neg - 1) * NumberOfPorts + port2Neg - 1
                 fd_s22 = SnPWFC(idx_sd)
 
                 Dim fd_s As New Waveform
@@ -128,20 +128,20 @@ Partial Public Class SnP_Tool
             ElseIf Test_parameter = "ZCC" Then
 
                 Dim fd_s11 As New Waveform
-                Dim idx_sd As Integer = (i_sig_p - 1) * NumberOfPorts + i_sig_n - 1
+                Dim idx_sd As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 fd_s11 = SnPWFC(idx_sd)
 
                 Dim fd_s12 As New Waveform
-                idx_sd = (i_ref_p - 1) * NumberOfPorts + i_sig_n - 1
+                idx_sd = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                 fd_s12 = SnPWFC(idx_sd)
 
 
                 Dim fd_s21 As New Waveform
-                idx_sd = (i_sig_p - 1) * NumberOfPorts + i_ref_n - 1
+                idx_sd = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                 fd_s21 = SnPWFC(idx_sd)
 
                 Dim fd_s22 As New Waveform
-                idx_sd = (i_ref_p - 1) * NumberOfPorts + i_ref_n - 1
+                idx_sd = (port1Neg - 1) * NumberOfPorts + port2Neg - 1
                 fd_s22 = SnPWFC(idx_sd)
 
                 Dim fd_s As New Waveform
@@ -186,16 +186,16 @@ Partial Public Class SnP_Tool
 
             If Test_parameter = "S" Then
 
-                Dim idx_s As Integer = (i_sig_p - 1) * NumberOfPorts + i_sig_n - 1
+                Dim idx_s As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 wf_port = wfc_all_ports_z_ref(idx_s)
                 wfCalculation.calc_RI_dB(wf_port, TestName_selected, wf_port_c)
             ElseIf Test_parameter = "SSD" Or Test_parameter = "SSC" Or Test_parameter = "CMRR2" Then
                 Dim wf_s1 As New Waveform
-                Dim idx_s As Integer = (i_sig_p - 1) * NumberOfPorts + i_sig_n - 1
+                Dim idx_s As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 wf_s1 = wfc_all_ports_z_ref(idx_s)
 
                 Dim wf_s2 As New Waveform
-                idx_s = (i_sig_p - 1) * NumberOfPorts + i_ref_n - 1
+                idx_s = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                 wf_s2 = wfc_all_ports_z_ref(idx_s)
                 If Test_parameter = "SSD" Then
                     wf_port = (wf_s1 - wf_s2) / Math.Sqrt(2)
@@ -209,11 +209,11 @@ Partial Public Class SnP_Tool
                 wfCalculation.calc_RI_dB(wf_port, TestName_selected, wf_port_c)
             ElseIf Test_parameter = "SDS" Or Test_parameter = "SCS" Or Test_parameter = "CMRR1" Then
                 Dim wf_s1 As New Waveform
-                Dim idx_s As Integer = (i_sig_p - 1) * NumberOfPorts + i_sig_n - 1
+                Dim idx_s As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 wf_s1 = wfc_all_ports_z_ref(idx_s)
 
                 Dim wf_s2 As New Waveform
-                idx_s = (i_ref_p - 1) * NumberOfPorts + i_sig_n - 1
+                idx_s = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                 wf_s2 = wfc_all_ports_z_ref(idx_s)
                 If Test_parameter = "SDS" Then
                     wf_port = (wf_s1 - wf_s2) / Math.Sqrt(2)
@@ -227,19 +227,19 @@ Partial Public Class SnP_Tool
                 ' Mixed-mode cases need all four single-ended terms built from the two row ports
                 ' and the two column ports.
                 Dim wf_s11 As New Waveform
-                Dim idx_s As Integer = (i_sig_p - 1) * NumberOfPorts + i_sig_n - 1
+                Dim idx_s As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 wf_s11 = wfc_all_ports_z_ref(idx_s)
 
                 Dim wf_s12 As New Waveform
-                idx_s = (i_ref_p - 1) * NumberOfPorts + i_sig_n - 1
+                idx_s = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                 wf_s12 = wfc_all_ports_z_ref(idx_s)
 
                 Dim wf_s21 As New Waveform
-                idx_s = (i_sig_p - 1) * NumberOfPorts + i_ref_n - 1
+                idx_s = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                 wf_s21 = wfc_all_ports_z_ref(idx_s)
 
                 Dim wf_s22 As New Waveform
-                idx_s = (i_ref_p - 1) * NumberOfPorts + i_ref_n - 1
+                idx_s = (port1Neg - 1) * NumberOfPorts + port2Neg - 1
                 wf_s22 = wfc_all_ports_z_ref(idx_s)
                 If Test_parameter = "SDD" Then
                     wf_port = (wf_s11 - wf_s12 - wf_s21 + wf_s22) / 2

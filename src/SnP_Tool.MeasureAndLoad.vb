@@ -39,10 +39,10 @@ Partial Public Class SnP_Tool
             Dim testname As String = Signal_list(i)(0)
             Dim testsig As String = Signal_list(i)(1).ToUpper
 
-            Dim P_plus_pos As Integer = Signal_list(i)(2)
-            Dim P_minus_pos As Integer = Signal_list(i)(3)
-            Dim P_plus_neg As Integer = Signal_list(i)(4)
-            Dim P_minus_neg As Integer = Signal_list(i)(5)
+            Dim port1Pos As Integer = Signal_list(i)(2)
+            Dim port1Neg As Integer = Signal_list(i)(3)
+            Dim port2Pos As Integer = Signal_list(i)(4)
+            Dim port2Neg As Integer = Signal_list(i)(5)
 
             Dim Zref As Double = Signal_list(i)(6)
             ' The default rise time is 50 ps. An entry of "35" in field 7 becomes 35 * 10^-12 s. A
@@ -80,7 +80,7 @@ Partial Public Class SnP_Tool
                     Dim tempwfc As New Waveform
                     ' Flattened matrix index. For example, with 4 ports and ports 3 and 2, k = (3
                     ' - 1) * 4 + 2 - 1 = 9.
-                    Dim k As Integer = (P_plus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    Dim k As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                     tempwfc = SnPWFC.Item(k)
                     fs = tempwfc.X.Delta
                     ' The pulse period is the reciprocal of the frequency step, times 10^-9. If
@@ -111,13 +111,13 @@ Partial Public Class SnP_Tool
 
                     ' Four entries are gathered for the pair: plus-to-plus, minus-to-plus,
                     ' plus-to-minus and minus-to-minus, taken from fields 2 to 5.
-                    k = (P_plus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    k = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                     tempwfc1 = SnPWFC.Item(k)
-                    k = (P_minus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    k = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                     tempwfc2 = SnPWFC.Item(k)
-                    k = (P_plus_pos - 1) * NumberOfPorts + P_minus_neg - 1
+                    k = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                     tempwfc3 = SnPWFC.Item(k)
-                    k = (P_minus_pos - 1) * NumberOfPorts + P_minus_neg - 1
+                    k = (port1Neg - 1) * NumberOfPorts + port2Neg - 1
                     tempwfc4 = SnPWFC.Item(k)
 
                     Dim tempTDDwfc As New Waveform
@@ -145,13 +145,13 @@ Partial Public Class SnP_Tool
                     Dim tempwfc4 As New Waveform
                     Dim k As Integer
 
-                    k = (P_plus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    k = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                     tempwfc1 = SnPWFC.Item(k)
-                    k = (P_minus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    k = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                     tempwfc2 = SnPWFC.Item(k)
-                    k = (P_plus_pos - 1) * NumberOfPorts + P_minus_neg - 1
+                    k = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                     tempwfc3 = SnPWFC.Item(k)
-                    k = (P_minus_pos - 1) * NumberOfPorts + P_minus_neg - 1
+                    k = (port1Neg - 1) * NumberOfPorts + port2Neg - 1
                     tempwfc4 = SnPWFC.Item(k)
 
                     Dim tempTCCwfc As New Waveform
@@ -186,7 +186,7 @@ Partial Public Class SnP_Tool
                 If testsig = "S" Then
                     Dim tempRefWFC As New Waveform
                     Dim Sdatadb As New Waveform
-                    Dim k As Integer = (P_plus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    Dim k As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                     tempRefWFC = Zref_SnPWFC.Item(k)
 
                     ' Converts the complex waveform to dB and names it after the test.
@@ -198,11 +198,11 @@ Partial Public Class SnP_Tool
                     ' Single-ended-to-mixed-mode tests on the stimulus side: the plus-port row
                     ' against the plus and minus columns of field 4 and field 5.
                     Dim tempSxxPost As New Waveform
-                    Dim k As Integer = (P_plus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    Dim k As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                     tempSxxPost = Zref_SnPWFC.Item(k)
 
                     Dim tempSxxNeg As New Waveform
-                    k = (P_plus_pos - 1) * NumberOfPorts + P_minus_neg - 1
+                    k = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                     tempSxxNeg = Zref_SnPWFC.Item(k)
 
                     Dim tempSdataRI As New Waveform
@@ -227,11 +227,11 @@ Partial Public Class SnP_Tool
                     ' Mirror of the block above: fixed column (field 4), rows taken from the plus
                     ' and minus ports in fields 2 and 3.
                     Dim tempSxxPost As New Waveform
-                    Dim k As Integer = (P_plus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    Dim k As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                     tempSxxPost = Zref_SnPWFC.Item(k)
 
                     Dim tempSxxNeg As New Waveform
-                    k = (P_minus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    k = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                     tempSxxNeg = Zref_SnPWFC.Item(k)
 
                     Dim tempSdataRI As New Waveform
@@ -258,13 +258,13 @@ Partial Public Class SnP_Tool
                     Dim tempSxxNegNeg As New Waveform
                     Dim k As Integer
 
-                    k = (P_plus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    k = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                     tempSxxPostPost = Zref_SnPWFC.Item(k)
-                    k = (P_minus_pos - 1) * NumberOfPorts + P_plus_neg - 1
+                    k = (port1Neg - 1) * NumberOfPorts + port2Pos - 1
                     tempSxxPostNeg = Zref_SnPWFC.Item(k)
-                    k = (P_plus_pos - 1) * NumberOfPorts + P_minus_neg - 1
+                    k = (port1Pos - 1) * NumberOfPorts + port2Neg - 1
                     tempSxxNegPost = Zref_SnPWFC.Item(k)
-                    k = (P_minus_pos - 1) * NumberOfPorts + P_minus_neg - 1
+                    k = (port1Neg - 1) * NumberOfPorts + port2Neg - 1
                     tempSxxNegNeg = Zref_SnPWFC.Item(k)
 
                     Dim tempSdataRI As New Waveform
