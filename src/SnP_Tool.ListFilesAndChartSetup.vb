@@ -301,7 +301,7 @@ Partial Public Class SnP_Tool
         Next
 
         ' Called only after the pair list and port choices are rebuilt.
-        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged_1(sender, e) Else updateTestPairList()
+        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged(sender, e) Else updateTestPairList()
         updateSignalList()
     End Sub
 
@@ -368,7 +368,7 @@ Partial Public Class SnP_Tool
     End Sub
 
     '--------  when a cell is double-clicked, find its name and plot the chart  ----------
-    Private Sub DataGridView_TestName_CellContentClick_1(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_TestName.CellDoubleClick
+    Private Sub DataGridView_TestName_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_TestName.CellDoubleClick
         ' Finds the first grid row that has any selected cell, uses its index to look up
         ' TestName_list, and plots when the test name is non-empty.
         Dim anycellselected As Boolean = False

@@ -76,7 +76,7 @@ Partial Public Class SnP_Tool
             Next
             If Not used Then ComboBox_p.Items.Add(port)
         Next
-        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged_1(sender, e) Else updateTestPairList()
+        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged(sender, e) Else updateTestPairList()
         updateSignalList()
     End Sub
 
@@ -192,7 +192,7 @@ Partial Public Class SnP_Tool
     ''' Finds the first row that has any selected cell and records it. The blank new-entry row
     ''' has no DiffPair_list entry, so clicking it clears the prompt.
     ''' </summary>
-    Private Sub DataGridView_DiffPair_CellContentClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView_DiffPair.CellMouseClick
+    Private Sub DataGridView_DiffPair_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView_DiffPair.CellMouseClick
         Dim found As Boolean = False
         Dim row As Integer = 0
         For row = 0 To DataGridView_DiffPair.Rows.Count - 1
@@ -220,7 +220,7 @@ Partial Public Class SnP_Tool
     ''' Works like the pair grid handler. TestName_selected is updated only when the clicked row
     ''' has a TestName_list entry.
     ''' </summary>
-    Private Sub DataGridView_TestName_CellContentClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView_TestName.CellMouseClick
+    Private Sub DataGridView_TestName_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView_TestName.CellMouseClick
         Dim found As Boolean = False
         Dim row As Integer = 0
         For row = 0 To DataGridView_TestName.Rows.Count - 1
@@ -270,7 +270,7 @@ Partial Public Class SnP_Tool
             Next
             If Not used Then ComboBox_p.Items.Add(port)
         Next
-        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged_1(sender, e) Else updateTestPairList()
+        If TestParameter_Selected.SelectedIndex > -1 Then TestParameter_Selected_SelectedIndexChanged(sender, e) Else updateTestPairList()
         updateSignalList()
     End Sub
 
@@ -384,7 +384,7 @@ Partial Public Class SnP_Tool
     ''' get port numbers on both sides. SSD/SSC/CMRR2 get a port on P1 and a pair on P2.
     ''' SDS/SCS/CMRR1 get a pair on P1 and a port on P2. Other types get pairs on both sides.
     ''' </summary>
-    Private Sub TestParameter_Selected_SelectedIndexChanged_1(sender As Object, e As EventArgs) Handles TestParameter_Selected.SelectedIndexChanged
+    Private Sub TestParameter_Selected_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TestParameter_Selected.SelectedIndexChanged
         If TestParameter_Selected.SelectedItem.toupper() = "S" Or TestParameter_Selected.SelectedItem.toupper() = "Z" Then
             ComboBox_P1.Items.Clear()
             ComboBox_P2.Items.Clear()

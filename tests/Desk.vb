@@ -137,7 +137,7 @@ Friend Class Desk
     End Sub
 
     Public Sub Plot(row As Integer)
-        SelectRow(Form.DataGridView_TestName, row, "DataGridView_TestName_CellContentClick_1")
+        SelectRow(Form.DataGridView_TestName, row, "DataGridView_TestName_CellDoubleClick")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
