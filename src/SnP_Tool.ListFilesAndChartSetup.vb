@@ -48,24 +48,24 @@ Partial Public Class SnP_Tool
         TestName_list.Clear()
         DataGridView_TestName.Rows.Clear()
         ' Counts accepted rows and serves as the row index for both the grid and TestName_list.
-        Dim n_1 As Integer = 0 
+        Dim acceptedRows As Integer = 0 
 
         '-----------  convert the Data to testname_list  --------- 
         For i As Integer = 0 To arraylist_data.Length - 1
             Try
-                Dim test_name_OK As Boolean = False
                 Dim parameter_OK As Boolean = False
-                Dim BW_OK As Boolean = False
-                Dim parameter_type_OK As Boolean = False
+                Dim Zref_OK As Boolean = False
+                Dim ports_OK As Boolean = False
+                Dim risetime_OK As Boolean = False
 
-                '----------- Check if the test name match the following parameters --------
+                '----------- Check if the parameter is one of AllTestParameters --------
                 For j As Integer = 0 To AllTestParameters.Length - 1
                     ' The loop does not stop at the first match, but the result is the same: true
                     ' if any allowed name equals column 1, ignoring case.
-                    if (arraylist_data(i).Split(CChar(separator))(1).ToUpper = AllTestParameters(j).ToUpper) then test_name_OK = True
+                    if (arraylist_data(i).Split(CChar(separator))(1).ToUpper = AllTestParameters(j).ToUpper) then parameter_OK = True
                 Next
 
-                '------------  Check if Bandwidth is OK  ---------------
+                '------------  Check if the P1 and P2 columns are OK  ---------------
                 if( (arraylist_data(i).Split(CChar(separator))(1).ToUpper = "S") Or (arraylist_data(i).Split(CChar(separator))(1).ToUpper = "Z")) Then
                    ' For S and Z rows, columns 2 and 3 must be whole numbers of at least 1. And
                    ' does not short-circuit, so all four conversions run, and any non-numeric text
@@ -73,7 +73,7 @@ Partial Public Class SnP_Tool
                    Try
                       if( (CDbl(arraylist_data(i).Split(CChar(separator))(2)) >= 1) And (CDbl(arraylist_data(i).Split(CChar(separator))(2)) Mod 1 = 0) _
                       And (CDbl(arraylist_data(i).Split(CChar(separator))(3)) >= 1) And (CDbl(arraylist_data(i).Split(CChar(separator))(3)) Mod 1 = 0) ) Then
-                        BW_OK = True 
+                        ports_OK = True 
                         ' Rebuilds the row with the two columns converted to Long text, so
                         ' "T1,S,2.0,1,5e9," becomes "T1,S,2,1,5e9,". Only columns 0 to 5 are kept,
                         ' so any extra fields are dropped.
@@ -82,7 +82,7 @@ Partial Public Class SnP_Tool
                                             arraylist_data(i).Split(CChar(separator))(5)
                       End if
                    Catch ex As Exception                   
-                     BW_OK = False
+                     ports_OK = False
                    End Try
 
                 Elseif( (arraylist_data(i).Split(CChar(separator))(1).ToUpper = "SSD") Or (arraylist_data(i).Split(CChar(separator))(1).ToUpper = "SSC") Or _
@@ -90,72 +90,72 @@ Partial Public Class SnP_Tool
                    ' SSD, SSC and CMRR2 rows need a positive number in column 2 and text in column
                    ' 3 that does not start with a digit. An empty column 3 makes First() throw,
                    ' which rejects the row.
-                   Try  '----- check BW (Hz)
+                   Try  '----- check P1 and P2
                       if( (CDbl(arraylist_data(i).Split(CChar(separator))(2)) > 0) And ( "1234567890".IndexOf(arraylist_data(i).Split(CChar(separator))(3).First().ToString()) < 0 ) )Then
-                        BW_OK = True
+                        ports_OK = True
                       End if
                    Catch ex As Exception
-                     BW_OK = False
+                     ports_OK = False
                    End Try
 
                 Elseif( (arraylist_data(i).Split(CChar(separator))(1).ToUpper = "SDS") Or (arraylist_data(i).Split(CChar(separator))(1).ToUpper = "SCS") Or _
                         (arraylist_data(i).Split(CChar(separator))(1).ToUpper = "CMRR1") ) Then                    
                    ' The mirror of the previous case: column 2 must not start with a digit, and
                    ' column 3 must be a positive number.
-                   Try  '----- check BW (Hz)
+                   Try  '----- check P1 and P2
                       if( ( "1234567890".IndexOf(arraylist_data(i).Split(CChar(separator))(2).First().ToString()) < 0)And (CDbl(arraylist_data(i).Split(CChar(separator))(3)) > 0 ) )Then
-                        BW_OK = True
+                        ports_OK = True
                       End if
                    Catch ex As Exception
-                     BW_OK = False
+                     ports_OK = False
                    End Try
 
                 Else  '--- other test name
                    ' For any other allowed name, neither column 2 nor column 3 may start with a
                    ' digit, and both must be non-empty.
-                   Try  '----- check BW (Hz)
+                   Try  '----- check P1 and P2
                       if( ("1234567890".IndexOf(arraylist_data(i).Split(CChar(separator))(2).First().ToString()) < 0) And ("1234567890".IndexOf(arraylist_data(i).Split(CChar(separator))(3).First().ToString()) < 0))Then
-                        BW_OK = True
+                        ports_OK = True
                       End if
                    Catch ex As Exception
-                     BW_OK = False
+                     ports_OK = False
                    End Try
 
                 End if
 
-                Try  '----- check Frequency (Hz)
+                Try  '----- check Zref (ohms)
                      ' Column 4 must parse as a positive number. Unlike columns 2 and 3 of S and Z
                      ' rows, its text is stored exactly as written.
-                     if (CDbl(arraylist_data(i).Split(CChar(separator))(4)) > 0) Then parameter_OK = True  
+                     if (CDbl(arraylist_data(i).Split(CChar(separator))(4)) > 0) Then Zref_OK = True  
                 Catch ex As Exception
-                     parameter_OK = False
+                     Zref_OK = False
                 End Try
 
-                '----- check parameter type (differential or single ended)
+                '----- check the rise time (ps)
                 If(arraylist_data(i).Split(CChar(separator))(1).First().ToString.ToUpper = "Z") Then 
                     ' Names whose first letter is Z, including plain "Z", need a positive number
                     ' in column 5, and all other names need column 5 to be empty. An empty column
                     ' 1 makes First() throw into the outer Catch, which aborts the whole load.
                     Try
-                        if (CDbl(arraylist_data(i).Split(CChar(separator))(5)) > 0) Then parameter_type_OK= True
+                        if (CDbl(arraylist_data(i).Split(CChar(separator))(5)) > 0) Then risetime_OK= True
                     Catch ex2 As Exception
-                        parameter_type_OK = False
+                        risetime_OK = False
                     End Try
                 Else
-                    if( arraylist_data(i).Split(CChar(separator))(5) = "" ) Then parameter_type_OK = True
+                    if( arraylist_data(i).Split(CChar(separator))(5) = "" ) Then risetime_OK = True
                 End if
 
                 '--------  Import the Test Parameter to the TestName_list table -----------         
-                If (test_name_OK And BW_OK And parameter_OK And parameter_type_OK) Then
+                If (parameter_OK And ports_OK And Zref_OK And risetime_OK) Then
                     ' The row is split again here, so for rows that were not rebuilt the stored
                     ' array keeps every field, but only the first six are shown or saved. The grid
                     ' is assumed to have at least six columns.
                     TestName_list.Add(arraylist_data(i).Split(CChar(separator)))
-                    DataGridView_TestName.Rows.Insert(n_1, 1)
+                    DataGridView_TestName.Rows.Insert(acceptedRows, 1)
                     For j As Integer = 0 To 5
-                        DataGridView_TestName(j,n_1).Value = TestName_list(n_1)(j)
+                        DataGridView_TestName(j,acceptedRows).Value = TestName_list(acceptedRows)(j)
                     Next
-                    n_1 = n_1 +1
+                    acceptedRows = acceptedRows +1
                 End If
 
             Catch ex As Exception
@@ -233,18 +233,18 @@ Partial Public Class SnP_Tool
         ' pairs.
         DiffPair_list.Clear()
         DataGridView_DiffPair.Rows.Clear()
-        Dim n_1 As Integer = 0 
+        Dim acceptedRows As Integer = 0 
         '-----------  convert the Data to DiffPair_list  --------- 
         For i As Integer = 0 To arraylist_data.Length - 1
             Dim number_OK As Boolean = False
-            Dim Different_OK As Boolean = False
+            Dim name_OK As Boolean = False
 
             ' The pair name in column 0 must not start with a digit. An empty name makes First()
             ' throw into the outer Catch, which aborts the load.
             Try
                 '------  Check if the pair name does not start with a digit ---------
 
-                If( "1234567890".IndexOf(arraylist_data(i).Split(CChar(separator))(0).First().ToString()) < 0 ) Then Different_OK = True
+                If( "1234567890".IndexOf(arraylist_data(i).Split(CChar(separator))(0).First().ToString()) < 0 ) Then name_OK = True
 
                 ' Both ports must be whole numbers of at least 1. The row is then rebuilt with
                 ' Long text, so "D1,3.0,4" becomes "D1,3,4" and any columns after the third are
@@ -266,14 +266,14 @@ Partial Public Class SnP_Tool
 
                 ' The equal-port check above compares the rebuilt text, so "3" and "3.0" count as
                 ' the same port and reject the row.
-                If(Different_OK And number_OK) Then
-                   '--------  Import the Test Parameter to the Data Sheet -----------
+                If(name_OK And number_OK) Then
+                   '--------  Import the pair to DiffPair_list and its grid -----------
                    DiffPair_list.Add(arraylist_data(i).Split(CChar(separator)))
-                   DataGridView_DiffPair.Rows.Insert(n_1, 1)
+                   DataGridView_DiffPair.Rows.Insert(acceptedRows, 1)
                     For j As Integer = 0 To 2
-                        DataGridView_DiffPair(j,n_1).Value = DiffPair_list(n_1)(j)
+                        DataGridView_DiffPair(j,acceptedRows).Value = DiffPair_list(acceptedRows)(j)
                     Next 
-                    n_1 = n_1 +1
+                    acceptedRows = acceptedRows +1
                 End If
 
             Catch ex As Exception
