@@ -1014,23 +1014,23 @@ Public Module WaveformSI
         End If
 
         ' Init calWfm and measuredWfm to the class defined waveforms
-        Dim calNormalizedWfm As Waveform = measuredWfm
-        Dim measuredNormalizedWfm As Waveform = calWfm
+        Dim measuredNormalizedWfm As Waveform = measuredWfm
+        Dim calNormalizedWfm As Waveform = calWfm
 
         ' Normalize step data
-        Dim error_ = NormalizeStep(measuredWfm, 1, calNormalizedWfm)
+        Dim error_ = NormalizeStep(measuredWfm, 1, measuredNormalizedWfm)
         If error_ Then
             Return error_
         End If
 
-        error_ = NormalizeStep(calWfm, 1, measuredNormalizedWfm)
+        error_ = NormalizeStep(calWfm, 1, calNormalizedWfm)
         If error_ Then
             Return error_
         End If
 
         'Number Points has an extra point
         ' Convert Step Data to S-Parameters
-        Step2SParam(calNormalizedWfm, measuredNormalizedWfm, numberPoints + 1, padding, sReal, sImag, F0, deltaF)
+        Step2SParam(measuredNormalizedWfm, calNormalizedWfm, numberPoints + 1, padding, sReal, sImag, F0, deltaF)
 
         ' Re-size the waveform and add a starting point
         For i As Integer = 0 To numberPoints - 1
@@ -1104,11 +1104,11 @@ Public Module WaveformSI
         Dim MaxFrequencyPrime As Double = 1 / MaxTime
         Dim MaxFrequency As Double = 1 / MaxTimePrime
         Dim calReal As Double() = New Double(n - 1) {}
-        Dim calImag As Double() = New Double(n - 1) {}
+        Dim testReal As Double() = New Double(n - 1) {}
         Dim vsPRIME As Double() = New Double(nPRIME - 1) {}
         Dim vpPRIME As Double() = New Double(nPRIME - 1) {}
         ' deltaT and deltaTP are per-sample amplitude steps of the line joining each array's end
-        ' values, not time steps; subtracting that line zeroes both ends of calReal and calImag,
+        ' values, not time steps; subtracting that line zeroes both ends of calReal and testReal,
         ' which here hold the cal and test data.
         Dim deltaT As Double = (calData(n - 1) - calData(0)) / (n - 1)
         Dim deltaTP As Double = (testData(n - 1) - testData(0)) / (n - 1)
@@ -1120,12 +1120,12 @@ Public Module WaveformSI
         testData.CopyTo(vpPRIME, 0)
         For i As Integer = 0 To n - 1
             calReal(i) = calData(i) - (calData(0) + i * deltaT)
-            calImag(i) = testData(i) - (testData(0) + i * deltaTP)
+            testReal(i) = testData(i) - (testData(0) + i * deltaTP)
             vsPRIME(i + n) = sumT - calData(i)
             vpPRIME(i + n) = sumP - testData(i)
         Next i
         Dim VsComplex As ILArray(Of Double) = calReal
-        Dim VpComplex As ILArray(Of Double) = calImag
+        Dim VpComplex As ILArray(Of Double) = testReal
 
         Dim VsPRIMEComplex As ILArray(Of Double) = vsPRIME
         Dim VpPRIMEComplex As ILArray(Of Double) = vpPRIME
@@ -1143,16 +1143,16 @@ Public Module WaveformSI
         For i As Integer = 0 To n - 1
             calReal(i) = FFTtoIFFT.GetValue(i).real / n
             tempImagVS(i) = FFTtoIFFT.GetValue(i).imag / n
-            calImag(i) = FFTVpToIFFTVp.GetValue(i).real / n
+            testReal(i) = FFTVpToIFFTVp.GetValue(i).real / n
             tempImagVP(i) = FFTVpToIFFTVp.GetValue(i).imag / n
             ' Bins are interleaved into 2n-length arrays: even indices above 0 take n-point bin i
             ' / 2, while bin 0 and odd indices take 2n-point bin i. vsPRIME and vpPRIME are reused
-            ' as real-part storage, and calReal and calImag now hold the n-point real parts of cal
+            ' as real-part storage, and calReal and testReal now hold the n-point real parts of cal
             ' and test.
             If i Mod 2 = 0 AndAlso i > 0 Then
                 vsPRIME(i) = calReal(i \ 2)
                 imagVS(i) = tempImagVS(i \ 2)
-                vpPRIME(i) = calImag(i \ 2)
+                vpPRIME(i) = testReal(i \ 2)
                 imagVP(i) = tempImagVP(i \ 2)
             Else
                 vsPRIME(i) = FFTVSPRIME.GetValue(i).real / nPRIME
@@ -1167,7 +1167,7 @@ Public Module WaveformSI
             If i Mod 2 = 0 Then
                 vsPRIME(i) = calReal(i \ 2)
                 imagVS(i) = tempImagVS(i \ 2)
-                vpPRIME(i) = calImag(i \ 2)
+                vpPRIME(i) = testReal(i \ 2)
                 imagVP(i) = tempImagVP(i \ 2)
             Else
                 vsPRIME(i) = FFTVSPRIME.GetValue(i).real / nPRIME
