@@ -2,7 +2,6 @@ Imports System.Math
 Imports Microsoft.VisualBasic.Conversion
 Imports SnP_Tool.Waveform
 Imports ILNumerics
-Imports ILNumerics.Drawing
 ''' <summary>
 ''' Signal-integrity routines that each take waveforms or arrays, return a WaveformErrors code and
 ''' hand results back through ByRef parameters, keeping no state between calls.
@@ -627,9 +626,8 @@ Public Module WaveformSI
         Dim yData = New Double(wfm.NumberPoints - 1) {}
         Dim i As Integer
 
-        ' w is the half width, 2 for width 5; it is declared Object, so the index arithmetic below
-        ' is late-bound.
-        Dim w As Object = width \ 2
+        ' w is the half width, 2 for width 5.
+        Dim w As Integer = width \ 2
         Dim total As Double = 0.0
         Dim myWidth As Integer = width
 
@@ -904,40 +902,39 @@ Public Module WaveformSI
         ' Get the array sign (negative, positive)
         Dim wfm1Sign As Integer = Math.Sign(wfm1.Item(wfm1.NumberPoints - 1) - wfm1.Item(0))
 
-        ' fallingIndex 0 marks that no crossing was found, since the search starts at index 1.
-        Dim fallingIndex As Integer = 0
+        ' crossingIndex 0 marks that no crossing was found, since the search starts at index 1.
+        Dim crossingIndex As Integer = 0
         ' Multiplying both sides by the edge sign turns a falling edge into a rising one, so the
         ' same test finds the first pair whose earlier sample is at or below the target and whose
         ' later sample is at or above it, in the edge's direction.
         For vIndex As Integer = 1 To wfm1.NumberPoints - 1
             ' If the sign is negative, we want to look for a negative value of the waveform, so as to get the proper signs for comparison
             If wfm1Sign * wfm1.Item(vIndex - 1) <= wfm1Sign * volts And wfm1Sign * wfm1.Item(vIndex) >= wfm1Sign * volts Then
-                ' Look for a valey
-                fallingIndex = vIndex
+                crossingIndex = vIndex
                 Exit For
             End If
         Next
 
 
         ' Check if we found an index
-        If fallingIndex = 0 Then
+        If crossingIndex = 0 Then
             returnVoltsTime = Double.NaN
             Return WaveformErrors.OutOfRange
         End If
 
         ' Find the line equation for y = mx + b between the found index and the
         ' previous index
-        Dim slope As Double = (wfm1.Y.primaryData(fallingIndex) - wfm1.Y.primaryData(fallingIndex - 1)) / wfm1.X.Delta
+        Dim slope As Double = (wfm1.Y.primaryData(crossingIndex) - wfm1.Y.primaryData(crossingIndex - 1)) / wfm1.X.Delta
 
         ' Find the time axis value at the found index
         Dim tOLD As Double = 0
         ' Linear interpolation between the found sample and the one before it. With 10 ps spacing,
         ' 0.1 V then 0.3 V, the later sample at 1.00 ns and a 0.2 V target: slope 2e10 V/s,
         ' intercept 0.3 - 20 = -19.7, and t = 19.9 / 2e10 = 0.995 ns, halfway between the samples.
-        wfm1.XValueAtDiscretePoint(fallingIndex, tOLD)
+        wfm1.XValueAtDiscretePoint(crossingIndex, tOLD)
 
         'Find the intercept:  intercept = y - slope*x
-        Dim intercept As Double = wfm1.Y.primaryData(fallingIndex) - slope * tOLD
+        Dim intercept As Double = wfm1.Y.primaryData(crossingIndex) - slope * tOLD
 
         'Solve y = slope*t + intercept for t at y = volts:
         returnVoltsTime = (volts - intercept) / slope
