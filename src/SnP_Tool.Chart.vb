@@ -324,25 +324,16 @@ Partial Public Class SnP_Tool
     ''' not changed.
     ''' </summary>
     Private Sub chart1_zoom(sender As Object, e As MouseEventArgs) Handles Chart1.MouseWheel
-        Dim xmin As Object = -2
-        Dim xmax As Object = 80000
+        Dim xmin As Double = -2
+        Dim xmax As Double = 80000
         If Chart1.ChartAreas(0).AxisY.Minimum.ToString.ToUpper = "NAN" Then
             Exit Sub
         End If
         Dim x_zoom As Double
-        Dim precision_x As Integer = 128
-        Dim precision_x1 As Integer = 995
-        Dim precision_x2 As Integer = 1269
 
         ' Maps the pixel position linearly across the whole control width: for an axis of 0 to
         ' 1200 and a mouse at mid-width, x_zoom = 600.
         x_zoom = e.X * (Chart1.ChartAreas(0).AxisX.Maximum - Chart1.ChartAreas(0).AxisX.Minimum) / Chart1.Size.Width + Chart1.ChartAreas(0).AxisX.Minimum
-        Dim y_zoom As Double
-        Dim precision_y As Integer = 71
-        Dim precision_y1 As Integer = 523
-        Dim precision_y2 As Integer = 553
-
-        y_zoom = e.Y * (Chart1.ChartAreas(0).AxisY.Maximum - Chart1.ChartAreas(0).AxisY.Minimum) / Chart1.Size.Height + Chart1.ChartAreas(0).AxisY.Minimum
         Dim zoom_factor As Single = 1.2
         Dim x_precision As Integer = 3
         Dim x_new_max As Single = 0
