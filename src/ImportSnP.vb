@@ -7,11 +7,10 @@ Public Module ImportSnP
         Try
             Dim ext As String = filename.Substring(filename.LastIndexOf(".") + 1, filename.Length - 1 - filename.LastIndexOf(".")).ToUpper
             If ext.Substring(0, 1) = "S" And ext.Substring(ext.Length - 1, 1) = "P" Then
-                NumberOfPorts = CDbl(ext.Substring(1, ext.Length - 2)) * 1S
+                NumberOfPorts = CDbl(ext.Substring(1, ext.Length - 2))
             End If
             If NumberOfPorts = 0 Then Return WaveformErrors.InvalidFileData
 
-            Dim return_str As String = ""
             Dim Fstart, Fstep As Double
             Fstart = 0.0
             Fstep = 0.0
@@ -52,13 +51,6 @@ Public Module ImportSnP
                 ii = ii + 1
             End While
 
-            Dim nammm As Long = ii
-            Dim nammm_2 As Long = 0
-            For nammm = ii To lines.Length - 1
-                If lines(nammm).Length = 0 Then
-                    nammm_2 = nammm_2 + 1
-                End If
-            Next
             Z0 = z0_value
 
             'The 'most' minimum f is (ii+3*NumberOfPorts+1)
