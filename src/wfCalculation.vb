@@ -260,9 +260,7 @@ Module wfCalculation
     ''' </summary>
     Public Sub delayms(ByVal ms As Integer)
         Dim startingTicks As Integer
-        If ms < 0 Or ms > 1000000.0 Then
-        End If
-        startingTicks = CInt(Environment.TickCount)
+        startingTicks = Environment.TickCount
         ' The elapsed ticks are taken modulo 2^32, so the count wrapping past its maximum neither
         ' overflows nor ends the wait early.
         While ((CLng(Environment.TickCount) - startingTicks) And &HFFFFFFFFL) < ms
