@@ -53,7 +53,7 @@ Public Module ImportCSV_data
 
         'loading data
         Dim input As New List(Of Double())
-        Dim Xvalues As Double() = New Double(numberofpoints - 1) {}
+        Dim Yvalues As Double() = New Double(numberofpoints - 1) {}
         ii = 0
         For Each line As String In lines.Skip(1)
             line = line.Replace(Delimiter.ToString, " ")
@@ -66,17 +66,15 @@ Public Module ImportCSV_data
             input.Add(Array.ConvertAll(line.Split(" "), Function(item) CDbl(item)))
             If ii = 0 Then
                 Xmin = input(ii)(0)
-                Xvalues(ii) = input(ii)(1)
+                Yvalues(ii) = input(ii)(1)
             ElseIf ii = 1 Then
                 Xstep = input(ii)(0) - Xmin
-                Xvalues(ii) = input(ii)(1)
+                Yvalues(ii) = input(ii)(1)
             Else
-                Xvalues(ii) = input(ii)(1)
+                Yvalues(ii) = input(ii)(1)
             End If
             ii = ii + 1
         Next
-
-        Dim Yvalues As Double() = Xvalues
 
         wf = New Waveform(New XData(Xunit, Xmin, Xstep), New YData(wf_name, Yunit, Yvalues))
 
