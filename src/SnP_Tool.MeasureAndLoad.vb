@@ -597,25 +597,25 @@ Partial Public Class SnP_Tool
     ''' </summary>
     Private Sub TextBox_TestName_TextChanged(sender As Object, e As EventArgs) Handles TextBox_TestName.TextChanged
 
-        Dim temp As Object = TextBox_TestName.Text
+        Dim testName As String = TextBox_TestName.Text
 
-        If temp.IndexOf("\") >= 0 Or
-            temp.IndexOf("/") >= 0 Or
-            temp.IndexOf(":") >= 0 Or
-            temp.IndexOf("*") >= 0 Or
-            temp.IndexOf("?") >= 0 Or
-            temp.IndexOf("""") >= 0 Or
-            temp.IndexOf("<") >= 0 Or
-            temp.IndexOf(">") >= 0 Or
-            temp.IndexOf("|") >= 0 Then
+        If testName.IndexOf("\") >= 0 Or
+            testName.IndexOf("/") >= 0 Or
+            testName.IndexOf(":") >= 0 Or
+            testName.IndexOf("*") >= 0 Or
+            testName.IndexOf("?") >= 0 Or
+            testName.IndexOf("""") >= 0 Or
+            testName.IndexOf("<") >= 0 Or
+            testName.IndexOf(">") >= 0 Or
+            testName.IndexOf("|") >= 0 Then
 
-            temp = temp.Replace("\", "").Replace("/", "").Replace(":", "").Replace("*", "").Replace("?", "").Replace("""", "").Replace("<", "").Replace(">", "").Replace("|", "")
+            testName = testName.Replace("\", "").Replace("/", "").Replace(":", "").Replace("*", "").Replace("?", "").Replace("""", "").Replace("<", "").Replace(">", "").Replace("|", "")
             ' Writing Text raises this handler again. The second pass finds nothing to strip, so
             ' the recursion stops after one level.
-            TextBox_TestName.Text = temp
+            TextBox_TestName.Text = testName
             ' Moves the caret to the end so typing continues after the cleaned text.
             TextBox_TestName.Select(TextBox_TestName.Text.Length, 1)
         End If
-        TextBox_TestName.Text = temp
+        TextBox_TestName.Text = testName
     End Sub
 End Class

@@ -14,15 +14,15 @@ Partial Public Class SnP_Tool
     ''' to strip, so the recursion stops there.
     ''' </summary>
     Private Sub TextBox_PairName_TextChanged(sender As Object, e As EventArgs) Handles TextBox_PairName.TextChanged
-        Dim pairName As Object = TextBox_PairName.Text
+        Dim pairName As String = TextBox_PairName.Text
         If pairName.IndexOf("\") >= 0 Or pairName.IndexOf("/") >= 0 Or pairName.IndexOf(":") >= 0 Or pairName.IndexOf("*") >= 0 Or pairName.IndexOf("?") >= 0 Or pairName.IndexOf("""") >= 0 Or pairName.IndexOf("<") >= 0 Or pairName.IndexOf(">") >= 0 Or pairName.IndexOf("|") >= 0 Then
             pairName = pairName.Replace("\", "").Replace("/", "").Replace(":", "").Replace("*", "").Replace("?", "").Replace("""", "").Replace("<", "").Replace(">", "").Replace("|", "")
-            TextBox_PairName.Text = CStr(pairName)
+            TextBox_PairName.Text = pairName
             ' Assigning Text moves the caret back to the start, so this puts it after the last
             ' character and typing can carry on.
             TextBox_PairName.Select(TextBox_PairName.Text.Length, 1)
         End If
-        TextBox_PairName.Text = CStr(pairName)
+        TextBox_PairName.Text = pairName
     End Sub
 
     ''' <summary>
