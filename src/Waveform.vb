@@ -421,15 +421,15 @@ Public Class Waveform
         Dim yPrimaryData = CType(wfm.Y.primaryData.Clone, Double())
 
         If Not IsNothing(wfm.Y.secondaryData) Then
-            Dim ySecondaryDataData = CType(wfm.Y.secondaryData.Clone, Double())
+            Dim ySecondaryData = CType(wfm.Y.secondaryData.Clone, Double())
 
             For i = 0 To wfm.NumberPoints - 1
                 yPrimaryData(i) += scalar
                 ' Adding zero keeps each imaginary sample as it was; the copy exists so the result
                 ' has its own array.
-                ySecondaryDataData(i) += 0
+                ySecondaryData(i) += 0
             Next
-            Return New Waveform(wfm.X, New YData(wfm.Y.name & " + " & scalar, wfm.Y.primaryUnits, yPrimaryData, wfm.Y.secondaryUnits, ySecondaryDataData))
+            Return New Waveform(wfm.X, New YData(wfm.Y.name & " + " & scalar, wfm.Y.primaryUnits, yPrimaryData, wfm.Y.secondaryUnits, ySecondaryData))
         Else
             For i = 0 To wfm.NumberPoints - 1
                 yPrimaryData(i) += scalar
