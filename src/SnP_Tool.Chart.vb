@@ -5,13 +5,6 @@ Imports System.Windows.Forms.DataVisualization.Charting
 Partial Public Class SnP_Tool
     Inherits System.Windows.Forms.Form
 
-
-    'test setting
-
-
-    'Required by the Windows Form Designer
-
-
     Private Sub MeasureAndShowChart()
         If SnPWFC.Values.Count = 0 Then
             MsgBox("Please load SnP data before taking any measurement.")

@@ -5,12 +5,6 @@ Partial Public Class SnP_Tool
     Inherits System.Windows.Forms.Form
 
 
-#Region "Previous measurement result and  measurement setup"
-
-
-#End Region
-
-
 #Region "Measurement and Export"
     ''' <summary>
     ''' Runs every row of Signal_list against SnPWFC. Impedance tests ("Z", "ZDD", "ZCC") go to Zres

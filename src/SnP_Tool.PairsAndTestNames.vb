@@ -3,10 +3,6 @@ Imports ILNumerics
 Partial Public Class SnP_Tool
     Inherits System.Windows.Forms.Form
 
-    'DiffPair Selections
-
-    'Test Name Selections
-
     ''' <summary>
     ''' Removes every character in the set \ / : * ? " &lt; &gt; | from the typed name as soon
     ''' as it appears, so "D1/x" becomes "D1x". Those are the characters Windows does not allow
