@@ -3,7 +3,7 @@ Imports System.Threading
 Imports System.ComponentModel
 Imports System.IO.Ports
 
-#Disable Warning BC42105, BC42105, BC42105, BC42106, BC42106, BC42016, BC42016, BC42016, BC42017, BC42017, BC42018, BC42018
+#Disable Warning BC42105, BC42106, BC42016, BC42017, BC42018
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class SnP_Tool
@@ -277,4 +277,4 @@ Partial Public Class SnP_Tool
 
 End Class
 
-#Enable Warning BC42105, BC42105, BC42105, BC42106, BC42106, BC42016, BC42016, BC42016, BC42017, BC42017, BC42018, BC42018
+#Enable Warning BC42105, BC42106, BC42016, BC42017, BC42018
