@@ -26,10 +26,6 @@ Partial Public Class SnP_Tool
             MsgBox("Please verify Differential Pair and Test name definition.")
             Exit Sub
         End If
-        Dim wfc_ports As New WaveformCollection
-
-
-        Dim wfc_all_ports As New WaveformCollection
 
         Prompt_Main.ForeColor = Color.Orange
         Prompt_Main.Text = "Taking Measurements ... "
@@ -64,7 +60,6 @@ Partial Public Class SnP_Tool
             Dim xmax As Double = 2.0E-9
             Dim tshift As Double = -1.0E-9
 
-            Dim Zt0 As New Waveform
             Dim t11 As New Waveform
             Dim Z11 As New Waveform
             Dim tdr_Deltatime As Double
@@ -73,13 +68,13 @@ Partial Public Class SnP_Tool
                 ' Row port1Pos, column port2Pos; with 4 ports, ports 1 and 3 give (0*4)+2 = 2.
                 Dim idx_sd As Integer = (port1Pos - 1) * NumberOfPorts + port2Pos - 1
                 fd_s = SnPWFC(idx_sd)
-                Dim deltaT As Double = fd_s.X.Delta
-                ' Example: a frequency step of 0.01 gives fs = 1/0.01*1e-9 = 1e-7, so
+                Dim fs As Double = fd_s.X.Delta
+                ' Example: a frequency step of 0.01 gives Tpulse = 1/0.01*1e-9 = 1e-7, so
                 ' tdr_Deltatime = 2e-12 and the volts_to_ohms scale 1e-9/tdr_Deltatime = 500.
-                Dim fs As Double = 1 / (deltaT) * 1.0E-9
-                tdr_Deltatime = fs / 50000
+                Dim Tpulse As Double = 1 / (fs) * 1.0E-9
+                tdr_Deltatime = Tpulse / 50000
                 WaveformSI.SDomainToTimeReflected(fd_s, tdr_Deltatime, tdr_res, xmin, xmax, tshift,
-                                       fs / 2 + tshift, TimeReturnType.Rho, "T11", 90, 10, t11, re_Z, 0)
+                                       Tpulse / 2 + tshift, TimeReturnType.Rho, "T11", 90, 10, t11, re_Z, 0)
                 ' Converts the reflected time response in t11 into an impedance curve in Z11
                 ' against re_Z.
                 WaveformSI.volts_to_ohms(t11, 1.0E-9 / tdr_Deltatime, Z11, 1, re_Z, 0.9)
@@ -111,10 +106,10 @@ Partial Public Class SnP_Tool
                 ' steps below use twice re_Z as the reference.
                 fd_s = (fd_s11 - fd_s12 - fd_s21 + fd_s22) / 2
 
-                Dim deltaT As Double = fd_s.X.Delta
-                Dim fs As Double = 1 / (deltaT) * 1.0E-9
-                tdr_Deltatime = fs / 50000
-                WaveformSI.SDomainToTimeReflected(fd_s, tdr_Deltatime, tdr_res, xmin, xmax, tshift, fs / 2 + tshift, TimeReturnType.Rho, "TDD11", 90, 10, t11, re_Z * 2, 0)
+                Dim fs As Double = fd_s.X.Delta
+                Dim Tpulse As Double = 1 / (fs) * 1.0E-9
+                tdr_Deltatime = Tpulse / 50000
+                WaveformSI.SDomainToTimeReflected(fd_s, tdr_Deltatime, tdr_res, xmin, xmax, tshift, Tpulse / 2 + tshift, TimeReturnType.Rho, "TDD11", 90, 10, t11, re_Z * 2, 0)
                 WaveformSI.volts_to_ohms(t11, 1.0E-9 / tdr_Deltatime, Z11, 1, re_Z * 2, 0.9)
                 Z11.Y.name = TestName_selected
                 Z11.Y.primaryUnits = "Ohm"
@@ -142,10 +137,10 @@ Partial Public Class SnP_Tool
                 ' re_Z/2 to volts_to_ohms.
                 fd_s = (fd_s11 + fd_s12 + fd_s21 + fd_s22) / 2
 
-                Dim deltaT As Double = fd_s.X.Delta
-                Dim fs As Double = 1 / (deltaT) * 1.0E-9
-                tdr_Deltatime = fs / 50000
-                WaveformSI.SDomainToTimeReflected(fd_s, tdr_Deltatime, tdr_res, xmin, xmax, tshift, fs / 2 + tshift, TimeReturnType.Rho, "TCC11", 90, 10, t11, re_Z * 2, 0)
+                Dim fs As Double = fd_s.X.Delta
+                Dim Tpulse As Double = 1 / (fs) * 1.0E-9
+                tdr_Deltatime = Tpulse / 50000
+                WaveformSI.SDomainToTimeReflected(fd_s, tdr_Deltatime, tdr_res, xmin, xmax, tshift, Tpulse / 2 + tshift, TimeReturnType.Rho, "TCC11", 90, 10, t11, re_Z * 2, 0)
                 WaveformSI.volts_to_ohms(t11, 1.0E-9 / tdr_Deltatime, Z11, 1, re_Z / 2, 0.9)
                 Z11.Y.name = TestName_selected
                 Z11.Y.primaryUnits = "Ohm"

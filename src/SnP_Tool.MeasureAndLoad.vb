@@ -64,7 +64,6 @@ Partial Public Class SnP_Tool
                 Dim T11End As Double = 2 * 10 ^ -9
 
                 Dim ReflectedWFC As New Waveform
-                Dim zWFC As New Waveform
                 Dim ZWFC_Single As New Waveform
                 Dim fs, Tpulse As Double
                 Dim time_sample As Double
