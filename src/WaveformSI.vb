@@ -927,14 +927,14 @@ Public Module WaveformSI
         Dim slope As Double = (wfm1.Y.primaryData(crossingIndex) - wfm1.Y.primaryData(crossingIndex - 1)) / wfm1.X.Delta
 
         ' Find the time axis value at the found index
-        Dim tOLD As Double = 0
+        Dim crossingTime As Double = 0
         ' Linear interpolation between the found sample and the one before it. With 10 ps spacing,
         ' 0.1 V then 0.3 V, the later sample at 1.00 ns and a 0.2 V target: slope 2e10 V/s,
         ' intercept 0.3 - 20 = -19.7, and t = 19.9 / 2e10 = 0.995 ns, halfway between the samples.
-        wfm1.XValueAtDiscretePoint(crossingIndex, tOLD)
+        wfm1.XValueAtDiscretePoint(crossingIndex, crossingTime)
 
         'Find the intercept:  intercept = y - slope*x
-        Dim intercept As Double = wfm1.Y.primaryData(crossingIndex) - slope * tOLD
+        Dim intercept As Double = wfm1.Y.primaryData(crossingIndex) - slope * crossingTime
 
         'Solve y = slope*t + intercept for t at y = volts:
         returnVoltsTime = (volts - intercept) / slope
@@ -949,17 +949,17 @@ Public Module WaveformSI
     ' --- percentReference is the percent at which to find times along line to calculate distance along (defaulted to 50) ---
     Public Function CalcTDTSkew(wfm1 As Waveform, wfm2 As Waveform, ByRef returnSkewValue As Double, Optional percentReference As Integer = 50) As WaveformErrors
         ' Calculates the skew between two waveforms
-        Dim error_ As WaveformErrors, iTDTPercentResult1 As Double, iTDTPercentResult2 As Double
+        Dim error_ As WaveformErrors, percentTime1 As Double, percentTime2 As Double
 
         ' Find the percentTime of the first Waveform
-        error_ = TDTPercentTime(wfm1, iTDTPercentResult1, percentReference)
+        error_ = TDTPercentTime(wfm1, percentTime1, percentReference)
         ' Either failure returns at once, leaving returnSkewValue as the caller passed it.
         If error_ Then
             Return error_
         End If
 
         ' Find the percentTime of the second Waveform
-        error_ = TDTPercentTime(wfm2, iTDTPercentResult2, percentReference)
+        error_ = TDTPercentTime(wfm2, percentTime2, percentReference)
         ' Skew is time1 - time2, positive when wfm1 crosses later: 1.25 ns against 1.20 ns gives
         ' 50 ps.
         If error_ Then
@@ -967,7 +967,7 @@ Public Module WaveformSI
         End If
 
         ' Skew value
-        returnSkewValue = iTDTPercentResult1 - iTDTPercentResult2
+        returnSkewValue = percentTime1 - percentTime2
 
         ' We found the skew, so return NoError
         Return WaveformErrors.NoError
@@ -1121,27 +1121,27 @@ Public Module WaveformSI
             vsPRIME(i + n) = sumT - calData(i)
             vpPRIME(i + n) = sumP - testData(i)
         Next i
-        Dim VsComplex As ILArray(Of Double) = calReal
-        Dim VpComplex As ILArray(Of Double) = testReal
+        Dim VsArray As ILArray(Of Double) = calReal
+        Dim VpArray As ILArray(Of Double) = testReal
 
-        Dim VsPRIMEComplex As ILArray(Of Double) = vsPRIME
-        Dim VpPRIMEComplex As ILArray(Of Double) = vpPRIME
+        Dim VsPRIMEArray As ILArray(Of Double) = vsPRIME
+        Dim VpPRIMEArray As ILArray(Of Double) = vpPRIME
         ' Four FFTs: n-point ones of the line-removed cal and test arrays, and 2n-point ones of
         ' the mirrored sequences; each is normalised by its own length in the loops below.
-        Dim FFTtoIFFT As ILArray(Of complex) = ILMath.fft(VsComplex.T)
-        Dim FFTVpToIFFTVp As ILArray(Of complex) = ILMath.fft(VpComplex.T)
-        Dim FFTVSPRIME As ILArray(Of complex) = ILMath.fft(VsPRIMEComplex.T)
-        Dim FFTVPPRIME As ILArray(Of complex) = ILMath.fft(VpPRIMEComplex.T)
+        Dim FFTVs As ILArray(Of complex) = ILMath.fft(VsArray.T)
+        Dim FFTVp As ILArray(Of complex) = ILMath.fft(VpArray.T)
+        Dim FFTVSPRIME As ILArray(Of complex) = ILMath.fft(VsPRIMEArray.T)
+        Dim FFTVPPRIME As ILArray(Of complex) = ILMath.fft(VpPRIMEArray.T)
         Dim tempImagVS As Double() = New Double(n - 1) {}
         Dim tempImagVP As Double() = New Double(n - 1) {}
         Dim imagVS As Double() = New Double(nPRIME - 1) {}
         Dim imagVP As Double() = New Double(nPRIME - 1) {}
 
         For i As Integer = 0 To n - 1
-            calReal(i) = FFTtoIFFT.GetValue(i).real / n
-            tempImagVS(i) = FFTtoIFFT.GetValue(i).imag / n
-            testReal(i) = FFTVpToIFFTVp.GetValue(i).real / n
-            tempImagVP(i) = FFTVpToIFFTVp.GetValue(i).imag / n
+            calReal(i) = FFTVs.GetValue(i).real / n
+            tempImagVS(i) = FFTVs.GetValue(i).imag / n
+            testReal(i) = FFTVp.GetValue(i).real / n
+            tempImagVP(i) = FFTVp.GetValue(i).imag / n
             ' Bins are interleaved into 2n-length arrays: even indices above 0 take n-point bin i
             ' / 2, while bin 0 and odd indices take 2n-point bin i. vsPRIME and vpPRIME are reused
             ' as real-part storage, and calReal and testReal now hold the n-point real parts of cal
