@@ -215,10 +215,6 @@ Public Class WaveformCollection
         ' Returns before the file is opened, so an empty collection creates or overwrites nothing.
         If Count = 0 Then Return WaveformErrors.WaveformCollectionEmpty
         Dim xtitle As String
-        Dim xdata(0 To NumberPoints - 1) As Double
-        For i As Integer = 0 To NumberPoints - 1
-            xdata(i) = X.Start + X.Delta * i
-        Next
         ' The x column title is chosen only from these exact spellings, so for example "ns" gives
         ' "Time" while "GHz" or "ms" fall through to "X Values".
         If {"S", "s", "ns", "nS", "Ns", "NS"}.Contains(X.Units) Then
@@ -282,10 +278,6 @@ Public Class WaveformCollection
     Public Function ExportCSV_Mag(ByVal fileName As String, Optional ByVal wfmNames As String() = Nothing) As WaveformErrors
         If Count = 0 Then Return WaveformErrors.WaveformCollectionEmpty
         Dim xtitle As String
-        Dim xdata(0 To NumberPoints - 1) As Double
-        For i As Integer = 0 To NumberPoints - 1
-            xdata(i) = X.Start + X.Delta * i
-        Next
         If {"S", "s", "ns", "nS", "Ns", "NS"}.Contains(X.Units) Then
             xtitle = "Time"
         ElseIf {"db", "dB", "Db", "DB"}.Contains(X.Units) Then
@@ -334,11 +326,6 @@ Public Class WaveformCollection
         'Checks to see if the waveform collection is empty
         If Count = 0 Then Return WaveformErrors.WaveformCollectionEmpty
 
-        'Creates x data array to hold the frequency values
-        Dim xdata(0 To NumberPoints - 1) As Double
-        For i As Integer = 0 To NumberPoints - 1
-            xdata(i) = X.Start + X.Delta * i
-        Next
         Dim writer As New System.IO.StreamWriter(fileName, False)
         ' Lines starting with "!" are comments in the Touchstone format; the four bracketed lines
         ' describe the row layout of the data that follows.
@@ -402,10 +389,6 @@ Public Class WaveformCollection
     ''' </list></remarks>
     Public Function ExportS2P(ByVal fileName As String, ByVal Port As Integer, ByVal Z0 As Double) As WaveformErrors
         If Count = 0 Then Return WaveformErrors.WaveformCollectionEmpty
-        Dim xdata(0 To NumberPoints - 1) As Double
-        For i As Integer = 0 To NumberPoints - 1
-            xdata(i) = X.Start + X.Delta * i
-        Next
         Dim writer As New IO.StreamWriter(fileName, False)
         writer.Write("!Example Labs, Waveform_2_S2P A.1" & vbCrLf)
         writer.Write("!Date: " & Format(Date.Now, "MM dd, yyyy HH:mm:ss") & vbCrLf)
